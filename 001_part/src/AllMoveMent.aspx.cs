@@ -1,0 +1,123 @@
+using System;
+using System.Data;
+using System.Web;
+using System.Web.Security;
+using System.Web.UI;
+using System.Web.UI.WebControls;
+using System.Web.UI.WebControls.WebParts;
+using System.Web.UI.HtmlControls;
+
+public partial class AllMoveMent : System.Web.UI.Page
+{
+    protected void Page_Load(object sender, EventArgs e)
+    {
+        if (!Page.IsPostBack)
+	    {
+            BindMoveMent();
+	    }
+    }
+    /// <summary>
+    /// The list is loaded fresh on every bind because the GridView keeps no data across postbacks.
+    /// PageIndex must be set before this call so the right page is shown.
+    /// </summary>
+    private void BindMoveMent()
+    {
+        wan_Notice infomation = new wan_Notice();
+        System.Data.SqlClient.SqlDataReader dr = infomation.GetMoveMentTitle();
+        System.Data.DataTable dt = SQLHelper.ConvertdrTodt(dr);
+
+        grvMoveMent.DataSource = dt.DefaultView;
+        grvMoveMent.DataBind();
+
+        ShowStatsPage();	
+        // The box shows the current page as a one-based number.
+        txtGoPage.Text = (grvMoveMent.PageIndex + 1).ToString();
+    }
+    /// <summary>
+    /// Each pager LinkButton's CommandArgument is first, next, prev or last. Any other value is
+    /// read as a zero-based page index, and non-numeric text throws.
+    /// </summary>
+    protected void PagerButtonClick(object sender, EventArgs e)
+    {
+        string arg = ((LinkButton)(sender)).CommandArgument;
+        switch (arg)
+        {
+            case "first":
+                grvMoveMent.PageIndex = 0;
+                break;
+            case "next":
+                if (grvMoveMent.PageIndex < grvMoveMent.PageCount - 1)
+                {
+                    grvMoveMent.PageIndex += 1;
+                }
+                break;
+            case "prev":
+                if (grvMoveMent.PageIndex > 0)
+                {
+                    grvMoveMent.PageIndex -= 1;
+                }
+                break;
+            case "last":
+                // When PageCount is 0, this sets PageIndex to -1.
+                grvMoveMent.PageIndex = grvMoveMent.PageCount - 1;
+                break;
+            default:
+                grvMoveMent.PageIndex = Convert.ToInt32(arg);
+                break;
+        }
+        BindMoveMent();
+    }
+    /// <summary>
+    /// 显示分页控件及当前状态
+    /// </summary>
+    private void ShowStatsPage()
+    {
+        // Rows counts only the rows on the current page. An empty page disables every pager
+        // control.
+        if (grvMoveMent.Rows.Count < 1)
+        {
+            btnFirst.Enabled = false;
+            btnLast.Enabled = false;
+            btnPrev.Enabled = false;
+            btnNext.Enabled = false;
+            labCurrentIndex.Visible = false;
+            btnGO.Enabled = false;
+        }
+        else
+        {
+            labCurrentIndex.Visible = true;
+            labCurrentIndex.Text = "第" + (grvMoveMent.PageIndex + 1) + "页,共" + grvMoveMent.Rows.Count+ "条" + "/" + grvMoveMent.PageCount + "页";
+            btnNext.Enabled = true;
+            btnPrev.Enabled = true;
+            btnLast.Enabled = true;
+            btnFirst.Enabled = true;
+            btnGO.Enabled = true;
+        }
+    }
+    protected void btnGO_Click(object sender, EventArgs e)
+    {
+        AdminSite admin=new AdminSite();
+        // Text that is not numeric, or a page outside 1..PageCount, leaves the current page
+        // unchanged. The grid is still rebound.
+        if (admin.IsNumeric(txtGoPage.Text.ToString()) && txtGoPage.Text.Trim() != "")
+        {
+            int pageIndex = int.Parse(txtGoPage.Text.Trim()) - 1;
+            if (pageIndex >= 0 && pageIndex < grvMoveMent.PageCount)
+            {
+                grvMoveMent.PageIndex = pageIndex;
+            }
+        }
+        BindMoveMent();
+    }
+    /// <summary>
+    /// Shortens titles to 20 characters plus "...". A null argument throws.
+    /// </summary>
+    protected string PartSubString(string s)
+    {
+        if (s.Length > 20)
+        {
+            return s.Substring(0, 20) + "...";
+        }
+        return s;
+    }
+}

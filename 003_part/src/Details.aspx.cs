@@ -1,0 +1,140 @@
+using System;
+using System.Web;
+using System.Web.Security;
+using System.Web.UI;
+using System.Web.UI.WebControls;
+using System.Web.UI.WebControls.WebParts;
+using System.Web.UI.HtmlControls;
+
+public partial class Details : System.Web.UI.Page
+{
+    private int nBusinessID = -1;
+    protected void Page_Load(object sender, EventArgs e)
+    {
+        if (Request.QueryString["ID"] != null)
+        {
+            if (!int.TryParse(Request.QueryString["ID"].ToString(), out nBusinessID))
+            { 
+                return; 
+            }
+            HttpCookie hide = Request.Cookies.Get("UserName");
+            if (hide != null)
+            {
+                panLogin.Visible = true;
+                panUnLogin.Visible = false;
+                ShowLogin();
+                return;
+            }
+            else
+            {
+                panLogin.Visible = false;
+                panUnLogin.Visible = true;
+                ShowUnLogin();
+                return;
+            }    
+        }
+    }
+    private void ShowLogin()
+    {
+        wan_Business business = new wan_Business();
+        System.Data.SqlClient.SqlDataReader dr = business.GetDetails(nBusinessID);
+        if (dr.Read())
+        {
+            labBusinessID1.Text = dr["BusinessID"].ToString();
+            int tianIndex = dr["GameTask"].ToString().IndexOf("天等级");
+            int nDaysSum = int.Parse(dr["GameTask"].ToString().Substring(0, tianIndex));
+            int nDelayDay = int.Parse(dr["DelayTime"].ToString());
+            int nSumDays = nDaysSum + nDelayDay;
+            DateTime dateTimeSum = (Convert.ToDateTime(dr["GameStart"].ToString())).AddDays(nSumDays);
+            TimeSpan ts = dateTimeSum.Subtract(System.DateTime.Now);
+            int nTS = ts.Days;
+            DateTime dtTemp = Convert.ToDateTime(dr["GameStart"].ToString());
+            if (dtTemp <= System.DateTime.Now)
+            {
+                if (int.Parse(dr["State"].ToString()) == 0)
+                {
+                    if (dateTimeSum > DateTime.Now)
+                    {
+                        labState1.Text = "代练中";
+                    }
+                }
+                else if (int.Parse(dr["State"].ToString()) == 1)
+                {
+                    labState1.Text = "已完成";
+                    labTime1.Text = "---";
+                }
+            }
+            else
+            {
+                labState1.Text = "已受理";
+                labTime1.Text = "---";
+            }
+            if (System.Convert.ToInt32(nTS.ToString()) >= 0)
+            {
+                labTime1.Text = "剩余" + ts.Days.ToString() + "天";
+            }
+
+            labBGameID.Text = dr["BGameID"].ToString();
+            labGameName1.Text = dr["GameName"].ToString();
+            labGameMessage1.Text = dr["GameMessage"].ToString();
+            labPracticeName1.Text = dr["PracticeName"].ToString();
+            labGameTask1.Text = dr["GameTask"].ToString();
+            labQQ.Text = dr["QQ"].ToString();
+            labMobile.Text = dr["Mobile"].ToString();
+            labCard1.Text = dr["Card"].ToString();
+            labAgreemet1.Text = dr["Agreemet"].ToString();
+            labCreateTime1.Text = dr["CreateTime"].ToString();
+            labUserName1.Text = dr["UserName"].ToString();
+        }
+    }
+    private void ShowUnLogin()
+    {
+        wan_Business business = new wan_Business();
+        System.Data.SqlClient.SqlDataReader dr = business.GetDetails(nBusinessID);
+        if (dr.Read())
+        {
+            labBusinessID.Text = dr["BusinessID"].ToString();
+            int tianIndex = dr["GameTask"].ToString().IndexOf("天等级");
+            int nDaysSum = int.Parse(dr["GameTask"].ToString().Substring(0, tianIndex));
+            int nDelayDay = int.Parse(dr["DelayTime"].ToString());
+            int nSumDays = nDaysSum + nDelayDay;
+            DateTime dateTimeSum = (Convert.ToDateTime(dr["GameStart"].ToString())).AddDays(nSumDays);
+            TimeSpan ts = dateTimeSum.Subtract(System.DateTime.Now);
+            int nTS = ts.Days;
+            DateTime dtTemp = Convert.ToDateTime(dr["GameStart"].ToString());
+            if (dtTemp <= System.DateTime.Now)
+            {
+                if (int.Parse(dr["State"].ToString()) == 0)
+                {
+                    if (dateTimeSum > DateTime.Now)
+                    {
+                        labState.Text = "代练中";
+                    }
+                }
+                else if (int.Parse(dr["State"].ToString()) == 1)
+                {
+                    labState.Text = "已完成";
+                    labTime.Text = "---";
+                }
+            }
+            else
+            {
+                labState.Text = "已受理";
+                labTime.Text = "---";
+            }
+            if (System.Convert.ToInt32(nTS.ToString()) >= 0)
+            {
+                labTime.Text = "剩余" + ts.Days.ToString() + "天";
+            }
+
+            labGameName.Text = dr["GameName"].ToString();
+            labGameMessage.Text = dr["GameMessage"].ToString();
+            labPracticeName.Text = dr["PracticeName"].ToString();
+            labGameTask.Text = dr["GameTask"].ToString();
+            labCard.Text = dr["Card"].ToString();
+            labAgreemet.Text = dr["Agreemet"].ToString();
+            labCreateTime.Text = dr["CreateTime"].ToString();
+            labUserName.Text = dr["UserName"].ToString();
+        }
+    }
+}

@@ -1,0 +1,20 @@
+using System;
+using System.Web;
+using System.Web.Security;
+using System.Web.UI;
+using System.Web.UI.WebControls;
+using System.Web.UI.WebControls.WebParts;
+using System.Web.UI.HtmlControls;
+
+public partial class Admin_AdminZuAdd : System.Web.UI.Page
+{
+    protected void Page_Load(object sender, EventArgs e)
+    {
+        //首先检查模块权限
+        UserSite UserSite = new UserSite();
+        if (UserSite.admin_NoTop(false))
+        {
+            return;
+        }
+    }
+}

@@ -1,0 +1,57 @@
+Option Strict On
+Option Explicit On
+
+
+Partial Public Class User_UserErr
+
+    '''<summary>
+    '''tishi 控件。
+    '''</summary>
+    '''<remarks>
+    '''自动生成的字段。
+    '''若要进行修改，请将字段声明从设计器文件移到代码隐藏文件。
+    '''</remarks>
+    Protected WithEvents tishi As Global.System.Web.UI.WebControls.Label
+
+    '''<summary>
+    '''zhuanxiang 控件。
+    '''</summary>
+    '''<remarks>
+    '''自动生成的字段。
+    '''若要进行修改，请将字段声明从设计器文件移到代码隐藏文件。
+    '''</remarks>
+    Protected WithEvents zhuanxiang As Global.System.Web.UI.WebControls.HyperLink
+
+    '''<summary>
+    '''form1 控件。
+    '''</summary>
+    '''<remarks>
+    '''自动生成的字段。
+    '''若要进行修改，请将字段声明从设计器文件移到代码隐藏文件。
+    '''</remarks>
+    Protected WithEvents form1 As Global.System.Web.UI.HtmlControls.HtmlForm
+
+    '''<summary>
+    '''Profile 属性。
+    '''</summary>
+    '''<remarks>
+    '''自动生成的属性。
+    '''</remarks>
+    Protected ReadOnly Property Profile() As Global.System.Web.Profile.DefaultProfile
+        Get
+            Return CType(Me.Context.Profile,Global.System.Web.Profile.DefaultProfile)
+        End Get
+    End Property
+
+    '''<summary>
+    '''ApplicationInstance 属性。
+    '''</summary>
+    '''<remarks>
+    '''自动生成的属性。
+    '''</remarks>
+    Protected ReadOnly Property ApplicationInstance() As Global.System.Web.HttpApplication
+        Get
+            Return CType(Me.Context.ApplicationInstance,Global.System.Web.HttpApplication)
+        End Get
+    End Property
+End Class

@@ -1,0 +1,3 @@
+public partial class datex {
+    protected System.Web.UI.WebControls.HiddenField hidd;
+}

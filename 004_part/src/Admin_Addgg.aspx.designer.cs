@@ -1,0 +1,3 @@
+public partial class Admin_Addgg {
+    protected CuteEditor.Editor editBody;
+}

@@ -1,0 +1,11 @@
+public partial class Admin_AdminZu {
+    protected System.Web.UI.WebControls.GridView GridView1;
+    protected System.Web.UI.WebControls.Label SumPage;
+    protected System.Web.UI.WebControls.LinkButton FistPage;
+    protected System.Web.UI.WebControls.LinkButton PrevPage;
+    protected System.Web.UI.WebControls.LinkButton NextPage;
+    protected System.Web.UI.WebControls.LinkButton LastPage;
+    protected System.Web.UI.WebControls.Label FenList;
+    protected System.Web.UI.WebControls.TextBox FreePage;
+    protected System.Web.UI.WebControls.Button GoToPage;
+}

@@ -1,0 +1,3 @@
+public partial class Admin_GameOrderX {
+    protected CuteEditor.Editor editAgreeBody;
+}

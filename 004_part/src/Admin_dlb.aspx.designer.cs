@@ -1,0 +1,22 @@
+public partial class Admin_dlb {
+    protected System.Web.UI.WebControls.GridView GridView1;
+    protected System.Web.UI.WebControls.Label SumPage;
+    protected System.Web.UI.WebControls.LinkButton FistPage;
+    protected System.Web.UI.WebControls.LinkButton PrevPage;
+    protected System.Web.UI.WebControls.LinkButton NextPage;
+    protected System.Web.UI.WebControls.LinkButton LastPage;
+    protected System.Web.UI.WebControls.Label FenList;
+    protected System.Web.UI.WebControls.TextBox FreePage;
+    protected System.Web.UI.WebControls.Button GoToPage;
+    protected System.Web.UI.WebControls.DropDownList XChoose;
+    protected System.Web.UI.WebControls.TextBox GuanJianZi;
+    protected System.Web.UI.WebControls.Button BatchDele;
+    protected System.Web.UI.WebControls.Button BatchHenHe;
+    protected System.Web.UI.WebControls.Button BatchLock;
+    protected System.Web.UI.WebControls.Button BatchKaiLock;
+    protected System.Web.UI.WebControls.Label DH;
+    protected System.Web.UI.WebControls.Panel quanfa;
+    protected System.Web.UI.WebControls.TextBox biaoti;
+    protected System.Web.UI.WebControls.TextBox zhengwen;
+    protected System.Web.UI.WebControls.Literal Literal1;
+}

@@ -1,0 +1,3 @@
+public partial class Admin_dlddshowN {
+    protected System.Web.UI.WebControls.Repeater Repeater1;
+}

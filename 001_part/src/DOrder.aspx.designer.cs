@@ -1,0 +1,3 @@
+public partial class DOrder {
+    protected System.Web.UI.WebControls.Label labAgree;
+}

@@ -1,0 +1,3 @@
+public partial class PayMoney {
+    protected System.Web.UI.WebControls.GridView grvMoney;
+}

@@ -1,0 +1,3 @@
+public partial class Bill {
+    protected System.Web.UI.WebControls.Label labBill;
+}

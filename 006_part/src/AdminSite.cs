@@ -528,7 +528,7 @@ public class AdminSite
     public string GetMassageNo(string AdminID)
     {
         // Rows are counted client-side, one Read per unreviewed message with ToWho=1 and State=0.
-        SqlDataReader mydb = this.Data_Reader("select LeaveID from wan_LeaveWord where ToWho=1 and State=0 and UserID=@UserID", "@UserID", AdminID.ToString());
+        SqlDataReader mydb = this.Data_Reader("select LeaveID from wan_LeaveWord where ToWho=1 and State=0");
         int lCount = 0;
         while (mydb.Read())
         {

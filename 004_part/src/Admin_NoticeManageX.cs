@@ -77,9 +77,9 @@ public partial class Admin_NoticeManageX:System.Web.UI.Page {
             return;
         }
         btnEdit.Enabled = false;
-        BindNotice();
         if (!this.Page.IsPostBack)
         {
+            BindNotice();
             btnDelete.Attributes["onclick"] = "return slcNo_click();";
         }
     }

@@ -31,10 +31,9 @@ public partial class Admin_cjwt : System.Web.UI.Page
         // The save button stays disabled on each load until an "edit" row command loads an entry
         // and enables it.
         btnEdit.Enabled = false;
-        // The grid is rebound on every load, postbacks included, before any event handler runs.
-        BindHelp();
         if (!Page.IsPostBack)
         {
+            BindHelp();
             // The client script slcNo_click decides whether the batch-delete postback goes ahead.
             btnDelete.Attributes["onclick"] = "return slcNo_click();";
         }

@@ -1,0 +1,16 @@
+<%@ Page Language="C#" AutoEventWireup="true" ValidateRequest="false" Inherits="Admin_AddNoticeX" %>
+<%@ Register Assembly="CuteEditor" Namespace="CuteEditor" TagPrefix="CE" %>
+<!DOCTYPE html>
+<html>
+<head runat="server"><title>添加站内公告</title></head>
+<body>
+<form id="form1" runat="server">
+<table width="98%" border="0" align="center" cellpadding="3" cellspacing="1" style="font-size:12px">
+  <tr><th colspan="2" style="background:#449AE8;color:#fff">添加站内公告</th></tr>
+  <tr><td width="80">公告标题：</td><td><asp:TextBox ID="txtNoticeTitle" runat="server" Width="400" /></td></tr>
+  <tr><td>公告内容：</td><td><CE:Editor ID="editNoticeBody" runat="server" Width="600" Height="300" /></td></tr>
+  <tr><td></td><td><asp:Button ID="btnAddNotice" runat="server" Text="添加公告" OnClick="btnAddNotice_Click" /></td></tr>
+</table>
+</form>
+</body>
+</html>

@@ -129,9 +129,7 @@ Partial Class User_Announcement
             End If
             GridViewData(Session("CommandText").ToString)
         ElseIf (e.CommandName = "S_Edit") Then
-            ' The id reaches AnnouncementAdd.aspx wrapped in single quotes, so that page has to
-            ' accept the quoted form.
-            Response.Redirect("AnnouncementAdd.aspx?id='" & e.CommandArgument.ToString() & "'")
+            Response.Redirect("AnnouncementAdd.aspx?id=" & e.CommandArgument.ToString())
         End If
     End Sub
 End Class

@@ -11,7 +11,7 @@ Partial Public Class User_AnnouncementAdd
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents Title As Global.System.Web.UI.WebControls.TextBox
+    Protected Title As Global.System.Web.UI.WebControls.TextBox
 
     '''<summary>
     '''xinxi control.

@@ -17,7 +17,7 @@ Partial Public Class User_UserBills
 
             ' The query text, user and search value are kept in Session so that paging, deleting
             ' and searching re-run the last search on postback.
-            Session("CommandText") = "select PayID,BankName,BusinessID,PayName,Money,PayTime from wan_Pay,wan_Bank where wan_Pay.BankID=wan_Bank.BankID and wan_Pay.PayToName=@user order by PayID desc"
+            Session("CommandText") = "select PayID,BankName,BusinessID,PayName,Money,PayTime from wan_Pay,wan_Bank where wan_Pay.BankID=wan_Bank.BankID and wan_Pay.PayToName in (select PracticeName from wan_Practice,wan_Users where wan_Practice.UserID=wan_Users.UserID and UserName=@user) order by PayID desc"
             Session("CommandUser") = User_Cookie.GetUser
             Session("CommandValue") = ""
             ' @value is empty here because the full-list query does not use it.
@@ -79,7 +79,7 @@ Partial Public Class User_UserBills
         Next
         ' The order number must equal BusinessID exactly, and only the current user's payments are
         ' searched.
-        Session("CommandText") = "select PayID,BankName,BusinessID,PayName,Money,PayTime from wan_Pay,wan_Bank where wan_Pay.BankID=wan_Bank.BankID and wan_Pay.PayToName=@user and wan_Pay.BusinessID=@value order by PayID desc"
+        Session("CommandText") = "select PayID,BankName,BusinessID,PayName,Money,PayTime from wan_Pay,wan_Bank where wan_Pay.BankID=wan_Bank.BankID and wan_Pay.PayToName in (select PracticeName from wan_Practice,wan_Users where wan_Practice.UserID=wan_Users.UserID and UserName=@user) and wan_Pay.BusinessID=@value order by PayID desc"
         Session("CommandUser") = User_Cookie.GetUser
         Session("CommandValue") = ddno2
 
@@ -91,7 +91,7 @@ Partial Public Class User_UserBills
             Dim DataConn As New SqlConnection(System.Configuration.ConfigurationManager.ConnectionStrings("SQLCONNECTIONSTRING").ToString)
             ' PayToName limits the delete to the current user's records, whatever PayID the row
             ' command carries.
-            Dim comStr As String = "delete wan_Pay where PayID=@id and PayToName=@user"
+            Dim comStr As String = "delete wan_Pay where PayID=@id and PayToName in (select PracticeName from wan_Practice,wan_Users where wan_Practice.UserID=wan_Users.UserID and UserName=@user)"
 
             cmd.Connection = DataConn
             cmd.CommandText = comStr
@@ -121,7 +121,7 @@ Partial Public Class User_UserBills
 
         ' The two datediff tests keep payments made on the same calendar day as @value. For
         ' example, a payment at 23:50 on the 4th matches a value of the 4th but not the 5th.
-        Session("CommandText") = "select PayID,BankName,BusinessID,PayName,Money,PayTime from wan_Pay,wan_Bank where wan_Pay.BankID=wan_Bank.BankID and wan_Pay.PayToName=@user and datediff(day,wan_Pay.PayTime,@value)>=0 and datediff(day,wan_Pay.PayTime,@value)<1 order by PayID desc"
+        Session("CommandText") = "select PayID,BankName,BusinessID,PayName,Money,PayTime from wan_Pay,wan_Bank where wan_Pay.BankID=wan_Bank.BankID and wan_Pay.PayToName in (select PracticeName from wan_Practice,wan_Users where wan_Practice.UserID=wan_Users.UserID and UserName=@user) and datediff(day,wan_Pay.PayTime,@value)>=0 and datediff(day,wan_Pay.PayTime,@value)<1 order by PayID desc"
         Session("CommandUser") = User_Cookie.GetUser
         Session("CommandValue") = zhizhi
 

@@ -65,18 +65,19 @@ Partial Public Class User_UserEdit
         Dim Arr As Object = Split(Str, ",")
         Dim i As Integer
         Dim ERRSTR1, UserPws, UserOldPws, Practice_ID, Practice_Tel, Practice_Simple, Practice_Adress, Practice_Qq, Practice_Mobile, Practice_Intro, Practice_Email, Practice_Url As String
+        ' Replace gives Nothing for an empty field: & "" keeps it "" for the NOT NULL profile columns.
         For i = LBound(Arr) To UBound(Arr)
             UserPws = Replace(xmm.Text.Trim, Arr(i), "")
             UserOldPws = Replace(jiumm.Text.Trim, Arr(i), "")
             Practice_ID = Replace(userid.Text.Trim, Arr(i), "")
             Practice_Adress = Replace(szqy.SelectedValue.Trim, Arr(i), "")
-            Practice_Simple = Replace(dlbjs.Text.Trim, Arr(i), "")
-            Practice_Intro = Replace(xijs.Text.Trim, Arr(i), "")
-            Practice_Qq = Replace(oicq.Text.Trim, Arr(i), "")
-            Practice_Tel = Replace(dianhua.Text.Trim, Arr(i), "")
-            Practice_Mobile = Replace(shouji.Text.Trim, Arr(i), "")
-            Practice_Email = Replace(youjian.Text.Trim, Arr(i), "")
-            Practice_Url = Replace(uptu.Text.Trim, Arr(i), "")
+            Practice_Simple = Replace(dlbjs.Text.Trim, Arr(i), "") & ""
+            Practice_Intro = Replace(xijs.Text.Trim, Arr(i), "") & ""
+            Practice_Qq = Replace(oicq.Text.Trim, Arr(i), "") & ""
+            Practice_Tel = Replace(dianhua.Text.Trim, Arr(i), "") & ""
+            Practice_Mobile = Replace(shouji.Text.Trim, Arr(i), "") & ""
+            Practice_Email = Replace(youjian.Text.Trim, Arr(i), "") & ""
+            Practice_Url = Replace(uptu.Text.Trim, Arr(i), "") & ""
         Next
 
         If InStr(Practice_Url, ":\") <= 0 OrElse userup.PostedFile.FileName = "" Then

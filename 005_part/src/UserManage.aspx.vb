@@ -139,12 +139,12 @@ Partial Class User_UserManage
             If Emlconn.State = ConnectionState.Closed Then
                 Emlconn.Open()
             End If
-            ' ToWho picks the table holding the sender name: 1 looks in wan_Users, 0 looks in
-            ' wan_Admin.
+            ' ToWho picks the sender name: 1 is the studio itself (wan_Users), 0 is the site
+            ' (wan_Company); UserID is the studio's in both.
             If CInt(drv("ToWho")) = 1 Then
                 str = "select UserName from wan_Users where UserID=@UserID"
             ElseIf CInt(drv("ToWho")) = 0 Then
-                str = "select UserName from wan_Admin where UserID=@UserID"
+                str = "select CompanyName from wan_Company"
             End If
             cmd.CommandText = str
             cmd.Parameters.AddWithValue("@UserID", drv("UserID").ToString)
@@ -248,7 +248,7 @@ Partial Class User_UserManage
     End Sub
 
     ''' <summary>
-    ''' Switches the list to ToWho=0 rows. Their sender names come from wan_Admin.
+    ''' Switches the list to ToWho=0 rows. Their sender is the site.
     ''' </summary>
     Protected Sub shou_Click(ByVal sender As Object, ByVal e As EventArgs) Handles shou.Click
         Dim ConnCommand As String

@@ -11,7 +11,7 @@ Partial Public Class User_UserManageSend
     '''自动生成的字段。
     '''若要进行修改，请将字段声明从设计器文件移到代码隐藏文件。
     '''</remarks>
-    Protected WithEvents Title As Global.System.Web.UI.WebControls.TextBox
+    Protected Title As Global.System.Web.UI.WebControls.TextBox
 
     '''<summary>
     '''xinxi 控件。

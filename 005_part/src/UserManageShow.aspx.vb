@@ -38,7 +38,7 @@ Partial Class User_UserManageShow
                 If CInt(reader("ToWho").ToString) = 1 Then
                     NickName.Text = User_Cookie.GetUser().ToString
                 Else
-                    str = "select UserName from wan_Admin where UserID=@UserID"
+                    str = "select CompanyName from wan_Company"
 
                     Dim connectionString1 As String = ConfigurationManager.ConnectionStrings("SQLCONNECTIONSTRING").ToString()
                     Dim selectSQL1 As String = str

@@ -32,8 +32,8 @@ public partial class DLSearch : System.Web.UI.Page
     AdminSite admin = new AdminSite();
 
     /// <summary>
-    /// Binds dropdowns on the first load only. The practice grid is rebound on every request,
-    /// including postbacks, and this rewrites Session["str"] before any click handler runs.
+    /// Binds dropdowns and the practice grid on the first load only. On a postback the search and
+    /// paging handlers bind from Session["str"].
     /// </summary>
     protected void Page_Load(object sender, EventArgs e)
     {
@@ -42,6 +42,10 @@ public partial class DLSearch : System.Web.UI.Page
             BinddlAddress();
             BindGame();
             BindAddress();
+        }
+        if (Page.IsPostBack)
+        {
+            return;
         }
 
         // Both ID and name must be present. The name is only displayed, and the game filter uses
@@ -56,8 +60,7 @@ public partial class DLSearch : System.Web.UI.Page
             }
             SqlConnection myC = new SqlConnection(ConfigurationManager.ConnectionStrings["SQLCONNECTIONSTRING"].ConnectionString);
             myC.Open();
-            // Each request that carries an ID adds one to that game's view count, postbacks
-            // included, because this block sits outside the IsPostBack check.
+            // Each first load that carries an ID adds one to that game's view count.
             string AddNum = "UPDATE wan_Game SET GameNum=GameNum+1 where GameID=" + nGame.ToString();
             SqlCommand AddNumCommand = new SqlCommand(AddNum, myC);
             AddNumCommand.ExecuteNonQuery();
@@ -124,10 +127,10 @@ public partial class DLSearch : System.Web.UI.Page
 
     protected void btnSearch_Click(object sender, ImageClickEventArgs e)
     {
+        nGameID = int.Parse(ddlGame.SelectedValue);
+        nAddress = int.Parse(ddlAddress.SelectedValue);
         if (txtPracticeName.Text == "")
         {
-            // nGameID and nAddress hold their defaults of 1 unless a SelectedIndexChanged handler
-            // ran earlier in this same postback.
             Session["str"] = "SELECT wan_Practice.PracticeID,wan_Practice.PracticeName,wan_Practice.PracticeQQ,wan_Practice.PracticeSimple,wan_Users.UserID FROM wan_Practice INNER JOIN wan_Users ON wan_Practice.UserID=wan_Users.UserID WHERE PracticeID IN(SELECT PracticeID FROM wan_PGame WHERE GameID='" + int.Parse(nGameID.ToString()) + "') AND wan_Practice.AddressID ='" + int.Parse(nAddress.ToString()) + "'AND wan_Users.State=1";
             admin.GridView_BindPage(Session["str"].ToString(), grvPractice, false, FistPage, PrevPage, NextPage, LastPage, FreePage, GoToPage, SumPage, FenList);
             litAddress.Text = ddlAddress.SelectedItem.Text.ToString();
@@ -216,8 +219,7 @@ public partial class DLSearch : System.Web.UI.Page
     }
 
     /// <summary>
-    /// All paging handlers rebind from Session["str"]. Because Page_Load has already rebound that
-    /// value on this request, they use the query Page_Load set.
+    /// All paging handlers rebind from Session["str"], the query the last list or search stored.
     /// </summary>
     protected void FistPage_Click(object sender, EventArgs e)
     {

@@ -11,8 +11,7 @@ using System.Data.SqlClient;
 public partial class GameSearch : System.Web.UI.Page
 {
     /// <summary>
-    /// Used only by the game search. Its value is whatever the field initialiser or the
-    /// selection-change handler set during the current request.
+    /// Used only by the game search, which takes it from the game the dropdown shows.
     /// </summary>
     private int nGameID = 1;
     private int nBusinessID = -1;
@@ -100,6 +99,7 @@ public partial class GameSearch : System.Web.UI.Page
     }
     protected void btnGame_Click(object sender, EventArgs e)
     {
+        nGameID = int.Parse(ddlGame.SelectedValue);
         // Unlike the lookups by number, this listing leaves out PracticeName and CreateTime. The
         // grid template must therefore not depend on those columns here.
         Session["str"] = "SELECT wan_Business.BusinessID,wan_Business.GameID,wan_Business.DelayTime,wan_Business.GameStart,wan_Business.GameMessage,wan_Business.GameTask,wan_Business.ShengHe,wan_Business.State,wan_Game.GameName FROM wan_Business INNER JOIN wan_Game ON wan_Game.GameID=wan_Business.GameID"+" WHERE wan_Business.GameID='" + nGameID + "' AND wan_Business.ShengHe=1";

@@ -38,9 +38,8 @@ public partial class LeaveWord : System.Web.UI.Page
 
     protected void btnLoad_Click(object sender, EventArgs e)
     {
-        // Only rejects when nickname, title and body are all empty. If any one is filled, the
-        // message is saved.
-        if (txtNickName.Text == "" && txtLeaveTitle.Text == "" && txtLeaveBody.Text == "")
+        // Nickname, title and body are each required (message 7 names all three).
+        if (txtNickName.Text == "" || txtLeaveTitle.Text == "" || txtLeaveBody.Text == "")
         {
             Response.Redirect("~/Error/Msg.aspx?ErrorUrl=7");
         }

@@ -30,7 +30,7 @@ public partial class Admin_dr : System.Web.UI.Page
 
         if (FileUp.PostedFile.ContentLength / 1024 <= 200)
         {
-            string strType = "image/pjpeg,image/gif,image/bmp,image/x-png";
+            string strType = "image/pjpeg,image/jpeg,image/gif,image/bmp,image/x-png,image/png";
             string[] filetype = strType.Split(',');
             bool typeok = false;
             for (int i = 0; i < filetype.Length; i++)

@@ -75,7 +75,7 @@ public class Admin_AddGuang : Page, IRequiresSessionState {
             Response.Write("<script>alert('上传图片的大小不能超过200K');</script>");
             return;
         }
-        string[] allowedTypes = "image/pjpeg".Split(',');
+        string[] allowedTypes = "image/pjpeg,image/jpeg".Split(',');
         bool isAllowed = false;
         foreach (string allowedType in allowedTypes) {
             if (UpPhoto1.PostedFile.ContentType.ToString() == allowedType) {
@@ -127,7 +127,7 @@ public class Admin_AddGuang : Page, IRequiresSessionState {
             Response.Write("<script>alert('上传图片的大小不能超过200K');</script>");
             return;
         }
-        string[] allowedTypes = "image/pjpeg".Split(',');
+        string[] allowedTypes = "image/pjpeg,image/jpeg".Split(',');
         bool isAllowed = false;
         foreach (string allowedType in allowedTypes) {
             if (UpPhoto2.PostedFile.ContentType.ToString() == allowedType) {
@@ -174,7 +174,7 @@ public class Admin_AddGuang : Page, IRequiresSessionState {
                 Response.Write("<script>alert('上传图片的大小不能超过200K');</script>");
                 return;
             }
-            string[] allowedTypes = "image/pjpeg,image/gif,image/bmp,image/x-png,application/x-shockwave-flash".Split(',');
+            string[] allowedTypes = "image/pjpeg,image/jpeg,image/gif,image/bmp,image/x-png,image/png,application/x-shockwave-flash".Split(',');
             bool isAllowed = false;
             foreach (string allowedType in allowedTypes) {
                 if (UpPhoto3.PostedFile.ContentType.ToString() == allowedType) {

@@ -82,7 +82,7 @@ Partial Public Class User_UserEdit
 
         If InStr(Practice_Url, ":\") <= 0 OrElse userup.PostedFile.FileName = "" Then
         Else
-            Dim strImageType As String = "image/pjpeg,image/gif,image/bmp,image/x-png"
+            Dim strImageType As String = "image/pjpeg,image/jpeg,image/gif,image/bmp,image/x-png,image/png"
             Dim arrImageType As Object = Split(strImageType, ",")
             Dim FileOK As Boolean = False
             For i = LBound(arrImageType) To UBound(arrImageType)

@@ -121,13 +121,14 @@ public partial class Register : System.Web.UI.Page
                 }
                 try
                 {
-                    user.AddUsers(nUserID, txtPracticeName.Text, nAddress, txtPracticeSimple.Text, txtPracticeIntro.Text, txtPracticeRealName.Text, txtPracticeCardID.Text, txtPracticeQQ.Text, txtPracticePhone.Text, txtPracticeMobile.Text, txtPracticeEmail.Text, nBankID, txtPracticeBCardID.Text);
+                    user.AddUsers(nUserID, txtPracticeName.Text, int.Parse(ddlAddressName.SelectedValue), txtPracticeSimple.Text, txtPracticeIntro.Text, txtPracticeRealName.Text, txtPracticeCardID.Text, txtPracticeQQ.Text, txtPracticePhone.Text, txtPracticeMobile.Text, txtPracticeEmail.Text, int.Parse(ddlBankName.SelectedValue), txtPracticeBCardID.Text);
                     System.Data.SqlClient.SqlDataReader draddID = user.GetPracticeID(txtPracticeName.Text);
                     if (draddID.Read())
                     {
                         nPracticeID = int.Parse(draddID["PracticeID"].ToString());
                         try
                         {
+                            cblGame_SelectedIndexChanged(cblGame, e);
                             for (int i = 0; i < GameID.Count; i++)
                             {
                                 user.AddPGame(int.Parse(GameID[i].ToString()), GameList[i].ToString(), nPracticeID);
@@ -135,7 +136,7 @@ public partial class Register : System.Web.UI.Page
                             txtUserName.Text = "";
                             txtPassword.Text = "";
                             txtPracticeName.Text = "";
-                            Response.Redirect("~/Error/Msg.aspx?ErrorUrl=4");
+                            Response.Redirect("~/Error/Msg.aspx?ErrorUrl=4", false);
                         }
                         catch (Exception)
                         {
@@ -169,7 +170,7 @@ public partial class Register : System.Web.UI.Page
     }
     protected void cblGame_SelectedIndexChanged(object sender, EventArgs e)
     {
-
+        GameID.Clear(); GameList.Clear();
         for (int i = 0; i < cblGame.Items.Count; i++)
         {
             if (cblGame.Items[i].Selected)

@@ -185,7 +185,7 @@ public partial class _Default : System.Web.UI.Page,IRequiresSessionState
 
     protected void btnPublish_Click(object sender, EventArgs e)
     {
-        if (txtMessageQQ.Text == "" && txtMessagePhone.Text == "" && txtMessageOrder.Text == "" && ddlGame.SelectedIndex == 0)
+        if (txtMessageQQ.Text == "" || txtMessagePhone.Text == "" || txtMessageOrder.Text == "" || ddlGame.SelectedIndex == 0)
         {
             Response.Redirect("~/Error/Msg.aspx?ErrorUrl=3");
         }
@@ -194,7 +194,7 @@ public partial class _Default : System.Web.UI.Page,IRequiresSessionState
             wan_Message myMessage = new wan_Message();
             try
             {
-                myMessage.AddMessage(this.ddlGameLine.SelectedValue.ToString(),this.ddlGame.SelectedIndex, txtMessageQQ.Text, txtMessagePhone.Text, txtMessageOrder.Text);
+                myMessage.AddMessage(this.ddlGameLine.SelectedValue.ToString(),int.Parse(this.ddlGame.SelectedValue), txtMessageQQ.Text, txtMessagePhone.Text, txtMessageOrder.Text);
                 this.BindMessageSearch();
                 txtMessageQQ.Text = "";
                 txtMessagePhone.Text = "";

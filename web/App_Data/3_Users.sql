@@ -5,13 +5,14 @@
 SET NAMES utf8mb4;
 DELIMITER $$
 
--- Studio login (the front login control). Callers decide what to do with State (1 = approved).
+-- Studio login (the front login control). Only approved studios (State = 1) are returned;
+-- one waiting for approval or locked gets no row, as a wrong password does.
 DROP PROCEDURE IF EXISTS Pr_GetUserLogin $$
 CREATE PROCEDURE Pr_GetUserLogin(IN pUserName VARCHAR(50), IN pPassword VARCHAR(255))
 BEGIN
   SELECT UserID, UserName, State, LoginTimes
   FROM wan_Users
-  WHERE UserName = pUserName AND Password = pPassword;
+  WHERE UserName = pUserName AND Password = pPassword AND State = 1;
 END $$
 
 -- Admin login (Admin/Login.aspx reads UserID, RoleID, UserName, LoginTimes).

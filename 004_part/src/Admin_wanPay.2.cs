@@ -154,19 +154,19 @@ public partial class Admin_wanPay:System.Web.UI.Page {
                     {
                         str = "<span style='color:#009900'>代练中</span>";
                     }
-                    else if (int.Parse(sdrBusiness["State"].ToString()) == 1)
-                    {
-                        str = "<span style='color:#0000FF'>已完成</span>";
-                    }
                     else
                     {
                         str = "<span style='color:#FF0000'>超时未完成</span>";
                     }
                 }
-                else
+                else if (int.Parse(sdrBusiness["State"].ToString()) == 1)
                 {
-                    str = "已受理";
+                    str = "<span style='color:#0000FF'>已完成</span>";
                 }
+            }
+            else
+            {
+                str = "已受理";
             }
         }
         sdrBusiness.Close();

@@ -137,7 +137,7 @@ public partial class Admin_dlb : System.Web.UI.Page
             case 3:
                 if (!Admin_SQL.IsNumeric(guanjian))
                 { guanjian = "0"; }
-                Session["str"] = "select wan_Practice.PracticeID,wan_Practice.PracticeName,AddressName,wan_Users.State as State,PracticePhone,wan_Users.UserID as UserID from wan_Users,wan_Practice,wan_Address,wan_Business where wan_Users.UserID=wan_Practice.UserID and wan_Address.AddressID=wan_Practice.AddressID and wan_Business.PracticeID=wan_Practice.PracticeID and wan_Business.BusinessID=" + guanjian.ToString() + " order by wan_Users.UserID desc";
+                Session["str"] = "select wan_Practice.PracticeID,wan_Practice.PracticeName,AddressName,wan_Users.State as State,PracticeRealName,wan_Users.UserID as UserID from wan_Users,wan_Practice,wan_Address,wan_Business where wan_Users.UserID=wan_Practice.UserID and wan_Address.AddressID=wan_Practice.AddressID and wan_Business.PracticeID=wan_Practice.PracticeID and wan_Business.BusinessID=" + guanjian.ToString() + " order by wan_Users.UserID desc";
                 break;
         }
         Admin_SQL.GridView_BindPage(Session["str"].ToString(), GridView1, false, FistPage, PrevPage, NextPage, LastPage, FreePage, GoToPage, SumPage, FenList);

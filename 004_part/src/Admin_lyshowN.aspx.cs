@@ -51,7 +51,7 @@ public partial class Admin_lyshowN : System.Web.UI.Page
                 }
                 else
                 {
-                    ToUserID.Text = cls.GetName(myDataReader["UserID"].ToString().Trim());
+                    ToUserID.Text = fl.GetName(myDataReader["UserID"].ToString().Trim());
                 }
                 flss.Close();
 
@@ -59,7 +59,7 @@ public partial class Admin_lyshowN : System.Web.UI.Page
             }
             else if (int.Parse(myDataReader["ToWho"].ToString().Trim()) == 1)
             {
-                ToUserID.Text = "<a href='AdminList.aspx?ID=" + myDataReader["UserID"].ToString().Trim() + "' target='right'>" + cls.GetName(myDataReader["UserID"].ToString().Trim()) + "</a>";
+                ToUserID.Text = "<a href='AdminList.aspx?ID=" + myDataReader["UserID"].ToString().Trim() + "' target='right'>" + fl.GetName(myDataReader["UserID"].ToString().Trim()) + "</a>";
                 WhoLog.Text = "代练吧";
             }
           

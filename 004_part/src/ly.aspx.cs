@@ -74,7 +74,7 @@ public partial class Admin_ly : System.Web.UI.Page
                 }
                 else
                 {
-                    lToWho.Text = adm.GetName(provider["UserID"].ToString().Trim());
+                    lToWho.Text = new AdminSite().GetName(provider["UserID"].ToString().Trim());
                 }
                 sdr.Close();
                 lWhoTo.Text = "网站客服";

@@ -40,35 +40,6 @@ BEGIN
   UPDATE wan_Admin SET LastLogoutTime = NOW() WHERE UserID = pUserID;
 END $$
 
-DROP PROCEDURE IF EXISTS Pr_GetRole $$
-CREATE PROCEDURE Pr_GetRole()
-BEGIN
-  SELECT RoleID, RoleName, RoleNo FROM wan_Role ORDER BY RoleID;
-END $$
-
--- Admin list with each admin's group name.
-DROP PROCEDURE IF EXISTS Pr_GetAdminManage $$
-CREATE PROCEDURE Pr_GetAdminManage()
-BEGIN
-  SELECT a.UserID, a.UserName, a.RoleID, IFNULL(r.RoleName, '') AS RoleName, a.LoginTimes,
-         a.LastLoginIP, a.LastLoginTime, a.LastLogoutTime
-  FROM wan_Admin a
-  LEFT JOIN wan_Role r ON r.RoleID = a.RoleID
-  ORDER BY a.UserID DESC;
-END $$
-
-DROP PROCEDURE IF EXISTS Pr_DeleteUserAdmin $$
-CREATE PROCEDURE Pr_DeleteUserAdmin(IN pUserID INT)
-BEGIN
-  DELETE FROM wan_Admin WHERE UserID = pUserID;
-END $$
-
-DROP PROCEDURE IF EXISTS Pr_GetAdminCount $$
-CREATE PROCEDURE Pr_GetAdminCount()
-BEGIN
-  SELECT COUNT(*) AS AdminCount FROM wan_Admin;
-END $$
-
 -- Studio profile (Users.AddUsers; Register.aspx, after Pr_AddUsers and Pr_GetUserID).
 DROP PROCEDURE IF EXISTS Pr_AddPractice $$
 CREATE PROCEDURE Pr_AddPractice(IN pUserID INT, IN pPracticeName VARCHAR(100), IN pAddressID INT,
@@ -126,14 +97,6 @@ BEGIN
   DELETE FROM wan_Users WHERE UserID = pUserID;
 END $$
 
--- Deletes a studio profile and its game links.
-DROP PROCEDURE IF EXISTS Pr_DeletePractice $$
-CREATE PROCEDURE Pr_DeletePractice(IN pPracticeID INT)
-BEGIN
-  DELETE FROM wan_PGame WHERE PracticeID = pPracticeID;
-  DELETE FROM wan_Practice WHERE PracticeID = pPracticeID;
-END $$
-
 -- 所有的客服QQ
 DROP PROCEDURE IF EXISTS Pr_GetCustomQQ $$
 CREATE PROCEDURE Pr_GetCustomQQ()
@@ -150,37 +113,6 @@ BEGIN
                         ELSE LoginTimes + 1 END,
       LastLoginIP = IFNULL(pIp, ''), LastLoginTime = NOW()
   WHERE UserID = pUserID;
-END $$
-
--- Records a studio logout / leave time.
-DROP PROCEDURE IF EXISTS Pr_AddUsersLeave $$
-CREATE PROCEDURE Pr_AddUsersLeave(IN pUserID INT)
-BEGIN
-  UPDATE wan_Users SET LastLeaveTime = NOW() WHERE UserID = pUserID;
-END $$
-
--- A studio's login record.
-DROP PROCEDURE IF EXISTS Pr_GetUserLeaveByUserID $$
-CREATE PROCEDURE Pr_GetUserLeaveByUserID(IN pUserID INT)
-BEGIN
-  SELECT UserID, UserName, State, LoginTimes, LastLoginIP, LastLoginTime, LastLeaveTime
-  FROM wan_Users WHERE UserID = pUserID;
-END $$
-
--- A studio login with its profile (if any), region and bank names.
-DROP PROCEDURE IF EXISTS Pr_GetUserByUserID $$
-CREATE PROCEDURE Pr_GetUserByUserID(IN pUserID INT)
-BEGIN
-  SELECT u.UserID, u.UserName, u.State, u.LoginTimes, u.LastLoginIP, u.LastLoginTime,
-         u.LastLeaveTime, u.CreateTime,
-         p.PracticeID, p.PracticeName, p.AddressID, a.AddressName, p.PracticeSimple, p.PracticeIntro,
-         p.PracticeRealName, p.PracticeCardID, p.PracticeQQ, p.PracticePhone, p.PracticeMobile,
-         p.PracticeEmail, p.BankID, b.BankName, p.PracticeBCardID, p.PracticeUrl
-  FROM wan_Users u
-  LEFT JOIN wan_Practice p ON p.UserID = u.UserID
-  LEFT JOIN wan_Address a ON a.AddressID = p.AddressID
-  LEFT JOIN wan_Bank b ON b.BankID = p.BankID
-  WHERE u.UserID = pUserID;
 END $$
 
 DROP PROCEDURE IF EXISTS Pr_GetCustomByID $$

@@ -37,12 +37,6 @@ BEGIN
   UPDATE wan_Agree SET AgreeBody = IFNULL(pAgreeBody, ''), AgreeTime = NOW() WHERE AgreeID = 1;
 END $$
 
-DROP PROCEDURE IF EXISTS Pr_UpDateAgreeSecond $$
-CREATE PROCEDURE Pr_UpDateAgreeSecond(IN pAgreeBody VARCHAR(6000))
-BEGIN
-  UPDATE wan_Agree SET AgreeBody = IFNULL(pAgreeBody, ''), AgreeTime = NOW() WHERE AgreeID = 2;
-END $$
-
 DROP PROCEDURE IF EXISTS Pr_UpDateAgreeForth $$
 CREATE PROCEDURE Pr_UpDateAgreeForth(IN pAgreeBody VARCHAR(6000))
 BEGIN

@@ -45,60 +45,6 @@ BEGIN
   ORDER BY b.BusinessID DESC;
 END $$
 
--- Same list as Pr_GetBusiness (no caller in the code).
-DROP PROCEDURE IF EXISTS Pr_GetBusiness1 $$
-CREATE PROCEDURE Pr_GetBusiness1()
-BEGIN
-  SELECT b.BusinessID, b.GameID, IFNULL(g.GameName, '') AS GameName, b.GameMessage, b.GameTask,
-         b.DelayTime, b.GameStart, b.ModeTime, b.PracticeID, b.PracticeName, b.Pay, b.Card,
-         b.CreateTime, b.ShengHe, b.State, b.JieSuan
-  FROM wan_Business b
-  LEFT JOIN wan_Game g ON g.GameID = b.GameID
-  WHERE b.ShengHe = 1
-  ORDER BY b.BusinessID DESC;
-END $$
-
--- Approved orders of one game.
-DROP PROCEDURE IF EXISTS Pr_GetBusinessByGameID $$
-CREATE PROCEDURE Pr_GetBusinessByGameID(IN pGameID INT)
-BEGIN
-  SELECT b.BusinessID, b.GameID, IFNULL(g.GameName, '') AS GameName, b.GameMessage, b.GameTask,
-         b.DelayTime, b.GameStart, b.ModeTime, b.PracticeID, b.PracticeName, b.Pay, b.Card,
-         b.CreateTime, b.ShengHe, b.State, b.JieSuan
-  FROM wan_Business b
-  LEFT JOIN wan_Game g ON g.GameID = b.GameID
-  WHERE b.GameID = pGameID AND b.ShengHe = 1
-  ORDER BY b.BusinessID DESC;
-END $$
-
--- Approved orders placed with one QQ number.
-DROP PROCEDURE IF EXISTS Pr_GetBusinessByQQ $$
-CREATE PROCEDURE Pr_GetBusinessByQQ(IN pQQ VARCHAR(20))
-BEGIN
-  SELECT b.BusinessID, b.GameID, IFNULL(g.GameName, '') AS GameName, b.GameMessage, b.GameTask,
-         b.DelayTime, b.GameStart, b.ModeTime, b.PracticeID, b.PracticeName, b.Pay, b.Card,
-         b.CreateTime, b.ShengHe, b.State, b.JieSuan
-  FROM wan_Business b
-  LEFT JOIN wan_Game g ON g.GameID = b.GameID
-  WHERE b.QQ = pQQ AND b.ShengHe = 1
-  ORDER BY b.BusinessID DESC;
-END $$
-
--- 在审核页面 根据BusinessID查询生意单: one order, any review state, every column.
--- (The caller sends the id as VarChar 20.)
-DROP PROCEDURE IF EXISTS Pr_GetBusinessByID $$
-CREATE PROCEDURE Pr_GetBusinessByID(IN pBusinessID VARCHAR(20))
-BEGIN
-  SELECT b.BusinessID, b.GameID, IFNULL(g.GameName, '') AS GameName, b.GameMessage, b.BGameID,
-         b.GameTask, b.DelayTime, b.GameStart, b.ModeTime, b.QQ, b.Mobile, b.Phone, b.PracticeName,
-         b.PracticeID, b.Pay, b.Card, b.Agreemet, b.CreateTime, b.ShengHe, b.State, b.JieSuan,
-         b.UserID, IFNULL(a.UserName, '') AS UserName
-  FROM wan_Business b
-  LEFT JOIN wan_Game g ON g.GameID = b.GameID
-  LEFT JOIN wan_Admin a ON a.UserID = b.UserID
-  WHERE b.BusinessID = pBusinessID;
-END $$
-
 -- 在诊所页面 根据PracticeID查询生意单: approved orders of one studio (id sent as VarChar 20).
 DROP PROCEDURE IF EXISTS Pr_GetBusinessByPracticeID $$
 CREATE PROCEDURE Pr_GetBusinessByPracticeID(IN pPracticeID VARCHAR(20))
@@ -109,18 +55,6 @@ BEGIN
   FROM wan_Business b
   LEFT JOIN wan_Game g ON g.GameID = b.GameID
   WHERE b.PracticeID = pPracticeID AND b.ShengHe = 1
-  ORDER BY b.BusinessID DESC;
-END $$
-
--- Every order, any review state, newest first.
-DROP PROCEDURE IF EXISTS Pr_GetBusinessAll $$
-CREATE PROCEDURE Pr_GetBusinessAll()
-BEGIN
-  SELECT b.BusinessID, b.GameID, IFNULL(g.GameName, '') AS GameName, b.GameMessage, b.GameTask,
-         b.DelayTime, b.GameStart, b.ModeTime, b.PracticeID, b.PracticeName, b.Pay, b.Card,
-         b.CreateTime, b.ShengHe, b.State, b.JieSuan
-  FROM wan_Business b
-  LEFT JOIN wan_Game g ON g.GameID = b.GameID
   ORDER BY b.BusinessID DESC;
 END $$
 
@@ -158,19 +92,6 @@ BEGIN
   LEFT JOIN wan_Game g ON g.GameID = b.GameID
   LEFT JOIN wan_Admin a ON a.UserID = b.UserID
   WHERE b.BusinessID = pBusinessID;
-END $$
-
--- 通过诊所的名称查询生意单: the orders of a studio name, any review state.
-DROP PROCEDURE IF EXISTS Pr_GetBusinessByPracticeName $$
-CREATE PROCEDURE Pr_GetBusinessByPracticeName(IN pPracticeName VARCHAR(200))
-BEGIN
-  SELECT b.BusinessID, b.GameID, IFNULL(g.GameName, '') AS GameName, b.GameMessage, b.GameTask,
-         b.DelayTime, b.GameStart, b.ModeTime, b.PracticeID, b.PracticeName, b.Pay, b.Card,
-         b.CreateTime, b.ShengHe, b.State, b.JieSuan
-  FROM wan_Business b
-  LEFT JOIN wan_Game g ON g.GameID = b.GameID
-  WHERE b.PracticeName = pPracticeName
-  ORDER BY b.BusinessID DESC;
 END $$
 
 -- 显示生意单详细信息 (Details.aspx): one order with its game name and the reviewing admin's

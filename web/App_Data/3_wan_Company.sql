@@ -23,43 +23,11 @@ BEGIN
   SELECT Url FROM wan_Company ORDER BY CompanyID LIMIT 1;
 END $$
 
--- 修改公司信息: writes every field of the company row (creates the row when there is none).
-DROP PROCEDURE IF EXISTS Pr_UpDateCompany $$
-CREATE PROCEDURE Pr_UpDateCompany(IN pCompanyName VARCHAR(200), IN pCompanyInfo VARCHAR(6000),
-  IN pCompanyPhone VARCHAR(50), IN pCompanyQQ VARCHAR(50), IN pCompanyEmail VARCHAR(50),
-  IN pCompanyFax VARCHAR(50), IN pCompanyAddress VARCHAR(255), IN pCompanyPost VARCHAR(50),
-  IN pCompanyPolice VARCHAR(200), IN pCompanyTitle VARCHAR(1000))
-BEGIN
-  IF EXISTS (SELECT 1 FROM wan_Company) THEN
-    UPDATE wan_Company
-    SET CompanyName = IFNULL(pCompanyName, ''), CompanyInfo = IFNULL(pCompanyInfo, ''),
-        CompanyPhone = IFNULL(pCompanyPhone, ''), CompanyQQ = IFNULL(pCompanyQQ, ''),
-        CompanyEmail = IFNULL(pCompanyEmail, ''), CompanyFax = IFNULL(pCompanyFax, ''),
-        CompanyAddress = IFNULL(pCompanyAddress, ''), CompanyPost = IFNULL(pCompanyPost, ''),
-        CompanyPolice = IFNULL(pCompanyPolice, ''), CompanyTitle = IFNULL(pCompanyTitle, '')
-    ORDER BY CompanyID LIMIT 1;
-  ELSE
-    INSERT INTO wan_Company (CompanyName, CompanyInfo, CompanyPhone, CompanyQQ, CompanyEmail,
-      CompanyFax, CompanyAddress, CompanyPost, CompanyPolice, CompanyTitle)
-    VALUES (IFNULL(pCompanyName, ''), IFNULL(pCompanyInfo, ''), IFNULL(pCompanyPhone, ''),
-      IFNULL(pCompanyQQ, ''), IFNULL(pCompanyEmail, ''), IFNULL(pCompanyFax, ''),
-      IFNULL(pCompanyAddress, ''), IFNULL(pCompanyPost, ''), IFNULL(pCompanyPolice, ''),
-      IFNULL(pCompanyTitle, ''));
-  END IF;
-END $$
-
 -- 查询公司信息 仅电话信息
 DROP PROCEDURE IF EXISTS Pr_GetCompanyPhone $$
 CREATE PROCEDURE Pr_GetCompanyPhone()
 BEGIN
   SELECT CompanyPhone FROM wan_Company ORDER BY CompanyID LIMIT 1;
-END $$
-
--- 修改公司网页logo
-DROP PROCEDURE IF EXISTS Pr_UpDateCompanyPicture $$
-CREATE PROCEDURE Pr_UpDateCompanyPicture(IN pUrl VARCHAR(255))
-BEGIN
-  UPDATE wan_Company SET Url = IFNULL(pUrl, '') ORDER BY CompanyID LIMIT 1;
 END $$
 
 -- 绑定网页公司名称

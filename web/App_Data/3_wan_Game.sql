@@ -14,19 +14,6 @@ BEGIN
   SELECT GameID, GameName, GameRank, GameNum FROM wan_Game ORDER BY GameID;
 END $$
 
--- 获取实践区: approved studios, newest first.
-DROP PROCEDURE IF EXISTS Pr_GetPractice $$
-CREATE PROCEDURE Pr_GetPractice()
-BEGIN
-  SELECT p.PracticeID, p.UserID, p.PracticeName, p.AddressID, IFNULL(a.AddressName, '') AS AddressName,
-         p.PracticeSimple, p.PracticeQQ, p.PracticeUrl, p.CreateTime
-  FROM wan_Practice p
-  INNER JOIN wan_Users u ON u.UserID = p.UserID
-  LEFT JOIN wan_Address a ON a.AddressID = p.AddressID
-  WHERE u.State = 1
-  ORDER BY p.PracticeID DESC;
-END $$
-
 -- One studio: every profile column, its region and bank names, login name and review state.
 DROP PROCEDURE IF EXISTS Pr_GetPracticeByID $$
 CREATE PROCEDURE Pr_GetPracticeByID(IN pPracticeID INT)
@@ -41,38 +28,6 @@ BEGIN
   LEFT JOIN wan_Address a ON a.AddressID = p.AddressID
   LEFT JOIN wan_Bank b ON b.BankID = p.BankID
   WHERE p.PracticeID = pPracticeID;
-END $$
-
--- Studio search: approved studios levelling a game, in a region, whose name contains the text.
--- A GameID or AddressID of 0 (or less) and an empty name leave that filter out.
-DROP PROCEDURE IF EXISTS Pr_GetPracticeByOther $$
-CREATE PROCEDURE Pr_GetPracticeByOther(IN pGameID INT, IN pAddressID INT, IN pPracticeName VARCHAR(100))
-BEGIN
-  SELECT p.PracticeID, p.UserID, p.PracticeName, p.AddressID, IFNULL(a.AddressName, '') AS AddressName,
-         p.PracticeSimple, p.PracticeQQ, p.PracticeUrl, p.CreateTime
-  FROM wan_Practice p
-  INNER JOIN wan_Users u ON u.UserID = p.UserID
-  LEFT JOIN wan_Address a ON a.AddressID = p.AddressID
-  WHERE u.State = 1
-    AND (IFNULL(pGameID, 0) <= 0
-         OR p.PracticeID IN (SELECT PracticeID FROM wan_PGame WHERE GameID = pGameID))
-    AND (IFNULL(pAddressID, 0) <= 0 OR p.AddressID = pAddressID)
-    AND (IFNULL(pPracticeName, '') = '' OR p.PracticeName LIKE CONCAT('%', pPracticeName, '%'))
-  ORDER BY p.PracticeID DESC;
-END $$
-
--- Approved studios levelling one game.
-DROP PROCEDURE IF EXISTS Pr_GetPracticeByGameID $$
-CREATE PROCEDURE Pr_GetPracticeByGameID(IN pGameID INT)
-BEGIN
-  SELECT p.PracticeID, p.UserID, p.PracticeName, p.AddressID, IFNULL(a.AddressName, '') AS AddressName,
-         p.PracticeSimple, p.PracticeQQ, p.PracticeUrl, p.CreateTime
-  FROM wan_Practice p
-  INNER JOIN wan_Users u ON u.UserID = p.UserID
-  LEFT JOIN wan_Address a ON a.AddressID = p.AddressID
-  WHERE u.State = 1
-    AND p.PracticeID IN (SELECT PracticeID FROM wan_PGame WHERE GameID = pGameID)
-  ORDER BY p.PracticeID DESC;
 END $$
 
 DROP PROCEDURE IF EXISTS Pr_DeleteGame $$

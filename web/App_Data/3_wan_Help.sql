@@ -29,13 +29,6 @@ BEGIN
   VALUES (IFNULL(pHelpTitle, ''), IFNULL(pHelpBody, ''), IFNULL(pToWho, 0), IFNULL(pUserID, 0), NOW());
 END $$
 
--- Every help entry for the back office, newest first.
-DROP PROCEDURE IF EXISTS Pr_GetHelpManage $$
-CREATE PROCEDURE Pr_GetHelpManage()
-BEGIN
-  SELECT HelpID, HelpTitle, HelpBody, ToWho, UserID, CreateTime FROM wan_Help ORDER BY HelpID DESC;
-END $$
-
 DROP PROCEDURE IF EXISTS Pr_DeleteHelp $$
 CREATE PROCEDURE Pr_DeleteHelp(IN pHelpID INT)
 BEGIN

@@ -84,14 +84,7 @@ END $$
 DROP PROCEDURE IF EXISTS Pr_GetBusinessByBusinessID $$
 CREATE PROCEDURE Pr_GetBusinessByBusinessID(IN pBusinessID INT)
 BEGIN
-  SELECT b.BusinessID, b.GameID, IFNULL(g.GameName, '') AS GameName, b.GameMessage, b.BGameID,
-         b.GameTask, b.DelayTime, b.GameStart, b.ModeTime, b.QQ, b.Mobile, b.Phone, b.PracticeName,
-         b.PracticeID, b.Pay, b.Card, b.Agreemet, b.CreateTime, b.ShengHe, b.State, b.JieSuan,
-         b.UserID, IFNULL(a.UserName, '') AS UserName
-  FROM wan_Business b
-  LEFT JOIN wan_Game g ON g.GameID = b.GameID
-  LEFT JOIN wan_Admin a ON a.UserID = b.UserID
-  WHERE b.BusinessID = pBusinessID;
+  CALL Pr_GetDetails(pBusinessID);
 END $$
 
 -- 显示生意单详细信息 (Details.aspx): one order with its game name and the reviewing admin's

@@ -48,11 +48,7 @@ END $$
 DROP PROCEDURE IF EXISTS Pr_GetPracticeNotice $$
 CREATE PROCEDURE Pr_GetPracticeNotice(IN pPracticeID INT)
 BEGIN
-  SELECT n.NoticeID, n.NoticeTitle, n.NoticeBody, n.NoticeTime, n.UserID, p.PracticeID, p.PracticeName
-  FROM wan_PrNotice n
-  INNER JOIN wan_Practice p ON p.UserID = n.UserID
-  WHERE p.PracticeID = pPracticeID
-  ORDER BY n.NoticeID DESC;
+  CALL Pr_GetPracticeNoticeByPracticeID(pPracticeID);
 END $$
 
 -- 根据公告ID查看诊所公告

@@ -62,8 +62,7 @@ END $$
 DROP PROCEDURE IF EXISTS Pr_GetMoveMentByMentID $$
 CREATE PROCEDURE Pr_GetMoveMentByMentID(IN pMoveMentID INT)
 BEGIN
-  SELECT MoveMentID, MoveMentTitle, MoveMentBody, MoveMentTime, UserID
-  FROM wan_MoveMent WHERE MoveMentID = pMoveMentID;
+  CALL Pr_GetMoveMentByID(pMoveMentID);
 END $$
 
 -- Every work-news title, newest first (AllMoveMent.aspx).

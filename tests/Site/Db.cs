@@ -36,6 +36,10 @@ namespace Site
             }
         }
 
+        /// <summary>A password as the site stores it (Users.Encrypt: MD5 of the UTF-16 text, "XX-XX-..." hex).</summary>
+        public static string Hash(string password) =>
+            BitConverter.ToString(System.Security.Cryptography.MD5.Create().ComputeHash(System.Text.Encoding.Unicode.GetBytes(password)));
+
         /// <summary>A name no earlier run has used, for the rows a test makes.</summary>
         public static string Unique(string prefix) => prefix + DateTime.Now.ToString("MMddHHmmssfff") + new Random().Next(100, 999);
     }

@@ -2,10 +2,6 @@ Imports System
 Imports System.Data
 Imports System.IO
 Imports System.Net
-Imports System.Net.Http
-Imports System.Net.Http.Headers
-Imports System.Security.Cryptography
-Imports System.Text
 Imports System.Text.RegularExpressions
 Imports System.Web
 Imports Site
@@ -25,19 +21,12 @@ Public Class UserCentreTests
         Public B As New Browser()
     End Class
 
-    ''' <summary>The password hash the site stores (Users.Encrypt: MD5 of UTF-16, "XX-XX-..." hex).</summary>
-    Private Shared Function Hash(password As String) As String
-        Using md5 As MD5 = MD5.Create()
-            Return BitConverter.ToString(md5.ComputeHash(Encoding.Unicode.GetBytes(password)))
-        End Using
-    End Function
-
     ''' <summary>A new studio: wan_Users (State 1) + wan_Practice, and a browser carrying its login cookie.</summary>
     Private Shared Function NewStudio(Optional password As String = "old123") As Studio
         Dim s As New Studio()
         s.Name = Db.Unique("u13")
         s.PracticeName = "工作室" & s.Name
-        Db.Execute("insert wan_Users (UserName,Password,State) values (@p0,@p1,1)", s.Name, Hash(password))
+        Db.Execute("insert wan_Users (UserName,Password,State) values (@p0,@p1,1)", s.Name, Db.Hash(password))
         s.UserID = CInt(Db.Scalar("select UserID from wan_Users where UserName=@p0", s.Name))
         Db.Execute("insert wan_Practice (UserID,PracticeName,AddressID,BankID,PracticeBCardID,PracticeRealName,PracticeQQ) values (@p0,@p1,1,1,'6222000011112222','张三','10000')", s.UserID, s.PracticeName)
         s.PracticeID = CInt(Db.Scalar("select PracticeID from wan_Practice where UserID=@p0", s.UserID))
@@ -279,7 +268,7 @@ Public Class UserCentreTests
         Assert.Equal("/User/UserErr.aspx?id=3", s.B.Url.PathAndQuery)
         Dim row = Db.Table("select AddressID,PracticeQQ,PracticeSimple,PracticeIntro,PracticeEmail from wan_Practice where UserID=@p0", s.UserID).Rows(0)
         Assert.Equal({region, "55555", "专业代练", "<p>详细介绍</p>", "a@b.cn"}, row.ItemArray.Select(Function(v) v.ToString()).ToArray())
-        Assert.Equal(Hash("old123"), Db.Scalar("select Password from wan_Users where UserID=@p0", s.UserID).ToString())
+        Assert.Equal(Db.Hash("old123"), Db.Scalar("select Password from wan_Users where UserID=@p0", s.UserID).ToString())
     End Sub
 
     <Fact>
@@ -289,11 +278,11 @@ Public Class UserCentreTests
         s.B.Post("jiumm", "wrong1", "xmm", "new456", "cxmm", "new456", "Button1", "保存修改")
         Assert.Equal("/User/UserErr.aspx?id=1", s.B.Url.PathAndQuery)
         Assert.Contains("输入原密码错误", s.B.Text)
-        Assert.Equal(Hash("old123"), Db.Scalar("select Password from wan_Users where UserID=@p0", s.UserID).ToString())
+        Assert.Equal(Db.Hash("old123"), Db.Scalar("select Password from wan_Users where UserID=@p0", s.UserID).ToString())
         s.B.Get("User/UserEdit.aspx")
         s.B.Post("jiumm", "old123", "xmm", "new456", "cxmm", "new456", "oicq", "66666", "Button1", "保存修改")
         Assert.StartsWith("/User/UserErr.aspx?id=2", s.B.Url.PathAndQuery)
-        Assert.Equal(Hash("new456"), Db.Scalar("select Password from wan_Users where UserID=@p0", s.UserID).ToString())
+        Assert.Equal(Db.Hash("new456"), Db.Scalar("select Password from wan_Users where UserID=@p0", s.UserID).ToString())
         Assert.Equal("66666", Db.Scalar("select PracticeQQ from wan_Practice where UserID=@p0", s.UserID).ToString())
     End Sub
 
@@ -302,26 +291,15 @@ Public Class UserCentreTests
         Dim s = NewStudio()
         s.B.Get("User/UserEdit.aspx")
         Dim gif As Byte() = {&H47, &H49, &H46, &H38, &H39, &H61, 1, 0, 1, 0, &H80, 0, 0, &HFF, &HFF, &HFF, 0, 0, 0, &H21, &HF9, 4, 1, 0, 0, 0, 0, &H2C, 0, 0, 0, 0, 1, 0, 1, 0, 0, 2, 2, &H44, 1, 0, &H3B}
-        Dim body As New MultipartFormDataContent()
-        Dim form = s.B.Form()
-        form("uptu") = "C:\fakepath\logo.gif"
-        form("Button1") = "保存修改"
-        For Each kv In form
-            body.Add(New StringContent(kv.Value), kv.Key)
-        Next
-        Dim logo As New ByteArrayContent(gif)
-        logo.Headers.ContentType = New MediaTypeHeaderValue("image/gif")
-        body.Add(logo, "userup", "logo.gif")
-        Using client As New HttpClient(New HttpClientHandler() With {.CookieContainer = s.B.Cookies})
-            Dim response = client.PostAsync(s.B.Url, body).Result
-            Assert.Equal("/User/UserErr.aspx?id=3", response.RequestMessage.RequestUri.PathAndQuery)
-            Dim url = Db.Scalar("select PracticeUrl from wan_Practice where UserID=@p0", s.UserID).ToString()
-            Assert.Matches("^\\Picture\\x_\d+\.gif$", url)
-            Dim thumb = client.GetAsync(New Uri(Browser.Root, url.Replace("\", "/").TrimStart("/"c))).Result
-            Assert.Equal(HttpStatusCode.OK, thumb.StatusCode)
-            Dim saved = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../../../web" & url.Replace("\", "/"))
-            If File.Exists(saved) Then File.Delete(saved)
+        s.B.Upload("userup", "logo.gif", "image/gif", gif, "uptu", "C:\fakepath\logo.gif", "Button1", "保存修改")
+        Assert.Equal("/User/UserErr.aspx?id=3", s.B.Url.PathAndQuery)
+        Dim url = Db.Scalar("select PracticeUrl from wan_Practice where UserID=@p0", s.UserID).ToString()
+        Assert.Matches("^\\Picture\\x_\d+\.gif$", url)
+        Using client As New WebClient()
+            Assert.NotEmpty(client.DownloadData(New Uri(Browser.Root, url.Replace("\", "/").TrimStart("/"c))))
         End Using
+        Dim saved = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../../../web" & url.Replace("\", "/"))
+        If File.Exists(saved) Then File.Delete(saved)
     End Sub
 
     ' ---- messages ----

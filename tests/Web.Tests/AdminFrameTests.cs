@@ -46,9 +46,7 @@ public class AdminFrameTests
         new Browser().LoginAdmin(name, "secret2");
 
         b.Get("Admin/adminmian.aspx");
-        var row = Regex.Match(b.Html, "<tr>(?:(?!</tr>).)*" + name + "(?:(?!</tr>).)*</tr>", RegexOptions.Singleline).Value;
-        var target = Regex.Match(row, "__doPostBack\\(&#39;([^&]*)&#39;").Groups[1].Value;
-        b.PostBack(target);
+        b.PostBack(b.Target(name, "Delet"));
         Assert.Equal(0, Convert.ToInt32(Db.Scalar("select count(*) from wan_Admin where UserName=@p0", name)));
         Assert.Contains(">admin<", b.Html);
     }
@@ -77,9 +75,8 @@ public class AdminFrameTests
         Assert.Contains(name + " 管理组 " + group, limited.Text);
 
         b.Get("Admin/AdminZu.aspx");
-        var row = Regex.Match(b.Html, "<tr>(?:(?!</tr>).)*" + group + "(?:(?!</tr>).)*</tr>", RegexOptions.Singleline).Value;
-        Assert.Matches(">1<", row);
-        b.PostBack(Regex.Match(row, "__doPostBack\\(&#39;([^&]*)&#39;").Groups[1].Value);
+        Assert.Matches(">1<", b.Row(group));
+        b.PostBack(b.Target(group, "Delet"));
         Assert.Equal(0, Convert.ToInt32(Db.Scalar("select count(*) from wan_Role where RoleName=@p0", group)));
         Assert.Equal(0, Convert.ToInt32(Db.Scalar("select count(*) from wan_Admin where UserName=@p0", name)));
     }
@@ -97,8 +94,7 @@ public class AdminFrameTests
     public void LogOutEndsTheSession()
     {
         string name = Db.Unique("out");
-        var hash = BitConverter.ToString(System.Security.Cryptography.MD5.Create().ComputeHash(System.Text.Encoding.Unicode.GetBytes("pw")));
-        Db.Execute("insert into wan_Admin (UserName,Password,RoleID) values (@p0,@p1,1)", name, hash);
+        Db.Execute("insert into wan_Admin (UserName,Password,RoleID) values (@p0,@p1,1)", name, Db.Hash("pw"));
         var b = new Browser().LoginAdmin(name, "pw");
         b.Get("Admin/LoginOut.aspx");
         Assert.EndsWith("/Admin/Login.aspx", b.Url.AbsolutePath);

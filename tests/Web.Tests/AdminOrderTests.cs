@@ -1,5 +1,4 @@
 using System;
-using System.Security.Cryptography;
 using System.Text;
 using System.Text.RegularExpressions;
 using Site;
@@ -45,21 +44,15 @@ public class AdminOrderTests
     static object Col(string table, string col, string key, int id) => Db.Scalar("select " + col + " from " + table + " where " + key + "=@p0", id);
 
     // ---- reading the page ----
-    /// The table row (from its "<tr") that holds the marker.
-    static string Row(Browser b, string marker) => Row(b.Html, marker);
-
+    /// The table row (from its "<tr") that holds the marker, in HTML gathered from several pages.
     static string Row(string html, string marker)
     {
         foreach (var tr in Regex.Split(html, "<tr")) if (tr.Contains(marker)) return tr;
         throw new InvalidOperationException("no row with " + marker);
     }
 
-    /// The postback target of the control (e.g. deleteBtn) in the row that holds the marker.
-    static string Target(Browser b, string marker, string id) =>
-        Regex.Match(Row(b, marker), "__doPostBack\\((?:'|&#39;|&#039;)([^'&]*\\$" + id + ")").Groups[1].Value;
-
     /// The form name of the check box (xuanze) in the row that holds the marker.
-    static string Box(Browser b, string marker) => Regex.Match(Row(b, marker), "name=\"([^\"]*\\$xuanze)\"").Groups[1].Value;
+    static string Box(Browser b, string marker) => Regex.Match(b.Row(marker), "name=\"([^\"]*\\$xuanze)\"").Groups[1].Value;
 
     static string Cell(int id) => "<td>" + id + "</td>";
 
@@ -166,7 +159,7 @@ public class AdminOrderTests
         var b = new Browser().LoginAdmin();
         b.Get("Admin/dd.aspx");
         b.Post("txtPracticeName", st, "btnPracticeName", "查询");
-        b.PostBack(Target(b, Chk(a), "deleteBtn"));
+        b.PostBack(b.Target(Chk(a), "deleteBtn"));
         Assert.Contains("数据删除成功", b.Html);
         Assert.Null(Col("wan_Business", "BusinessID", "BusinessID", a));
         b.Post("checkboxname", c + "," + d, "btnDelete", "删除");
@@ -181,7 +174,7 @@ public class AdminOrderTests
     {
         var name = Db.Unique("lim");
         Db.Execute("insert into wan_Role (RoleName,RoleNo) values (@p0,',1000,')", name);
-        var hash = BitConverter.ToString(MD5.Create().ComputeHash(Encoding.Unicode.GetBytes("pw")));
+        var hash = Db.Hash("pw");
         Db.Execute("insert into wan_Admin (UserName,Password,RoleID) select @p0,@p1,RoleID from wan_Role where RoleName=@p0", name, hash);
         var b = new Browser().LoginAdmin(name, "pw");
         foreach (var page in new[] { "dd", "MessageOrder", "dldd", "wanPay", "dlhk" })
@@ -233,7 +226,7 @@ public class AdminOrderTests
         var b = new Browser().LoginAdmin();
         b.Get("Admin/MessageOrder.aspx");
         PageTo(b, Chk(m1));
-        b.PostBack(Target(b, Chk(m1), "deleteBtn"));
+        b.PostBack(b.Target(Chk(m1), "deleteBtn"));
         Assert.Contains("数据删除成功", b.Html);
         Assert.Null(Col("wan_Message", "MessageID", "MessageID", m1));
         b.Post("checkboxname", m2 + "," + m3, "btnDelete", "删除");
@@ -251,13 +244,13 @@ public class AdminOrderTests
         var b = new Browser().LoginAdmin();
         b.Get("Admin/dldd.aspx");
         Assert.Contains("担保单管理首页", b.Text);
-        Assert.Contains("代练中", Row(b, Cell(a)));
-        Assert.Contains(">未结算<", Row(b, Cell(a)));
-        Assert.Contains("onclick=GetID(this.id),show()", Row(b, Cell(a)));
-        Assert.Contains("超时未完成", Row(b, Cell(o)));
-        Assert.Contains("已完成", Row(b, Cell(c)));
-        Assert.Contains("已结算", Row(b, Cell(c)));
-        Assert.Contains("已受理", Row(b, Cell(d)));
+        Assert.Contains("代练中", b.Row(Cell(a)));
+        Assert.Contains(">未结算<", b.Row(Cell(a)));
+        Assert.Contains("onclick=GetID(this.id),show()", b.Row(Cell(a)));
+        Assert.Contains("超时未完成", b.Row(Cell(o)));
+        Assert.Contains("已完成", b.Row(Cell(c)));
+        Assert.Contains("已结算", b.Row(Cell(c)));
+        Assert.Contains("已受理", b.Row(Cell(d)));
         Assert.DoesNotContain(Cell(e), b.Html);
     }
 
@@ -306,7 +299,7 @@ public class AdminOrderTests
         var b = new Browser().LoginAdmin();
         b.Get("Admin/dldd.aspx");
         b.Post("XChoose", "1", "GuanJianZi", p.ToString(), "ChaXun", "查询"); // just this studio's orders
-        b.PostBack(Target(b, Cell(a), "KanZiLiao"));
+        b.PostBack(b.Target(Cell(a), "KanZiLiao"));
         Assert.EndsWith("/Admin/dlddshowN.aspx?BusinessID=" + a, b.Url.PathAndQuery);
         Assert.Contains("担保单详细信息", b.Text);
         Assert.Contains(st, b.Text);
@@ -320,7 +313,7 @@ public class AdminOrderTests
         var b = new Browser().LoginAdmin();
         b.Get("Admin/dldd.aspx");
         b.Post("XChoose", "1", "GuanJianZi", p.ToString(), "ChaXun", "查询"); // just this studio's orders
-        b.PostBack(Target(b, Cell(a), "Delet"));
+        b.PostBack(b.Target(Cell(a), "Delet"));
         Assert.Null(Col("wan_Business", "BusinessID", "BusinessID", a));
         Assert.DoesNotContain(Cell(a), b.Html);
         b.Post(Box(b, Cell(c)), "on", Box(b, Cell(d)), "on", "BatchDele", "删除");
@@ -341,7 +334,7 @@ public class AdminOrderTests
         Assert.Equal(1, Convert.ToInt32(Col("wan_Business", "State", "BusinessID", a)));
         Assert.Equal(1, Convert.ToInt32(Col("wan_Business", "State", "BusinessID", c)));
         Assert.Equal(0, Convert.ToInt32(Col("wan_Business", "State", "BusinessID", keep)));
-        Assert.Contains("已完成", Row(b, Cell(a)));
+        Assert.Contains("已完成", b.Row(Cell(a)));
         b.Post(Box(b, Cell(a)), "on", "BatchIng", "设为代练中");
         Assert.Equal(0, Convert.ToInt32(Col("wan_Business", "State", "BusinessID", a)));
         Assert.Equal(1, Convert.ToInt32(Col("wan_Business", "State", "BusinessID", c)));
@@ -366,7 +359,7 @@ public class AdminOrderTests
         Assert.Equal(123.45m, Convert.ToDecimal(pay[0]["Money"]));
         Assert.Equal(st, pay[0]["PayToName"]);
         Assert.Equal(new DateTime(2024, 1, 2), Convert.ToDateTime(pay[0]["PayTime"]));
-        Assert.Contains("已结算", Row(b, Cell(a)));
+        Assert.Contains("已结算", b.Row(Cell(a)));
     }
 
     // ================= Admin/dlddshowN.aspx =================
@@ -398,7 +391,7 @@ public class AdminOrderTests
         var b = new Browser().LoginAdmin();
         b.Get("Admin/newshowddN.aspx?PracticeID=" + p);
         Assert.Contains("共2条记录", b.Text);
-        Assert.Contains("代练中", Row(b, Cell(a)));
+        Assert.Contains("代练中", b.Row(Cell(a)));
         Assert.Contains(Cell(c), b.Html);
         Assert.DoesNotContain(Cell(e), b.Html);
         Assert.DoesNotContain(Cell(x), b.Html);
@@ -419,7 +412,7 @@ public class AdminOrderTests
         Assert.Contains("共2条记录", b.Text);
         b.Post("XChoose", "3", "GuanJianZi", x.ToString(), "ChaXun", "查询");
         Assert.Contains("共1条记录", b.Text);
-        b.PostBack(Target(b, Cell(x), "KanZiLiao"));
+        b.PostBack(b.Target(Cell(x), "KanZiLiao"));
         Assert.EndsWith("/Admin/dlddshowN.aspx?BusinessID=" + x, b.Url.PathAndQuery);
         Assert.Contains(other, b.Text);
     }
@@ -431,7 +424,7 @@ public class AdminOrderTests
         int a = Order(g, p, st, 1), c = Order(g, p, st, 1), d = Order(g, p, st, 1), e = Order(g, p, st, 1);
         var b = new Browser().LoginAdmin();
         b.Get("Admin/newshowddN.aspx?PracticeID=" + p);
-        b.PostBack(Target(b, Cell(a), "Delet"));
+        b.PostBack(b.Target(Cell(a), "Delet"));
         Assert.Null(Col("wan_Business", "BusinessID", "BusinessID", a));
         Assert.Contains("共3条记录", b.Text);
         b.Post(Box(b, Cell(c)), "on", "BatchDele", "删除");
@@ -457,7 +450,7 @@ public class AdminOrderTests
         Assert.Equal(5, Convert.ToInt32(pay[0]["BankID"]));
         Assert.Equal(66.6m, Convert.ToDecimal(pay[0]["Money"]));
         Assert.Equal(st, pay[0]["PayToName"]);
-        Assert.Contains("已结算", Row(b, Cell(a)));
+        Assert.Contains("已结算", b.Row(Cell(a)));
     }
 
     // ================= Admin/wanPay.aspx =================
@@ -546,12 +539,12 @@ public class AdminOrderTests
         var b = new Browser().LoginAdmin();
         b.Get("Admin/wanPay.aspx");
         b.Post("txtBusinessID", a.ToString(), "btnBusinessID", "查询");
-        b.PostBack(Target(b, PayCell(n1), "payBack"));
+        b.PostBack(b.Target(PayCell(n1), "payBack"));
         Assert.Equal(1, Convert.ToInt32(Col("wan_Pay", "State", "PayID", p1)));
         Assert.Equal(0, Convert.ToInt32(Col("wan_Pay", "State", "PayID", p2)));
         b.Post("txtBusinessID", a.ToString(), "btnBusinessID", "查询");
-        Assert.Contains("已确认", Row(b, PayCell(n1)));
-        b.PostBack(Target(b, PayCell(n1), "payBack"));
+        Assert.Contains("已确认", b.Row(PayCell(n1)));
+        b.PostBack(b.Target(PayCell(n1), "payBack"));
         Assert.Equal(0, Convert.ToInt32(Col("wan_Pay", "State", "PayID", p1)));
     }
 
@@ -565,7 +558,7 @@ public class AdminOrderTests
         var b = new Browser().LoginAdmin();
         b.Get("Admin/wanPay.aspx");
         b.Post("txtBusinessID", a.ToString(), "btnBusinessID", "查询");
-        b.PostBack(Target(b, PayCell(n1), "deleteBtn"));
+        b.PostBack(b.Target(PayCell(n1), "deleteBtn"));
         Assert.Contains("数据删除成功", b.Html);
         Assert.Equal(0, Convert.ToInt32(Db.Scalar("select count(*) from wan_Pay where BusinessID=@p0", a)));
         Assert.Equal(1, Convert.ToInt32(Db.Scalar("select count(*) from wan_Pay where BusinessID=@p0", c)));
@@ -604,9 +597,9 @@ public class AdminOrderTests
         b.Get("Admin/wanPay.aspx");
         b.PostBack("btnOnline");
         Assert.EndsWith("/Admin/Online.aspx", b.Url.AbsolutePath);
-        Assert.Contains("12.50", Row(b, n1));
-        Assert.Contains("已支付", Row(b, n1));
-        Assert.Contains("未支付", Row(b, n2));
+        Assert.Contains("12.50", b.Row(n1));
+        Assert.Contains("已支付", b.Row(n1));
+        Assert.Contains("未支付", b.Row(n2));
     }
 
     // ================= Admin/dlhk.aspx =================
@@ -642,7 +635,7 @@ public class AdminOrderTests
         var b = new Browser().LoginAdmin();
         b.Get("Admin/dlhk.aspx");
         b.Post("XChoose", "3", "GuanJianZi", a.ToString(), "ChaXun", "查询");
-        b.PostBack(Target(b, PayCell(n1), "Delet"));
+        b.PostBack(b.Target(PayCell(n1), "Delet"));
         Assert.Null(Col("wan_Pay", "PayID", "PayID", p1));
         Assert.Contains("共2条记录", b.Text);
         b.Post(Box(b, PayCell(n2)), "on", Box(b, PayCell(n3)), "on", "BatchDele", "删除");

@@ -18,30 +18,6 @@ public class AdminSettingsTests
 
     static Browser Admin() => new Browser().LoginAdmin();
 
-    // The postback target of the control `id` in the table row that shows `text`.
-    static string Target(Browser b, string text, string id)
-    {
-        var row = Regex.Matches(b.Html, "<tr\\b.*?</tr>", RegexOptions.Singleline).Cast<Match>().First(m => m.Value.Contains(text)).Value;
-        return Regex.Match(row, "__doPostBack\\(&#39;([^&]*\\$" + id + ")&#39;|__doPostBack\\('([^']*\\$" + id + ")'").Groups.Cast<Group>().Skip(1).First(g => g.Success).Value;
-    }
-
-    // Posts the current form with one file sent under a given MIME type; the page is opened again afterwards.
-    static string Upload(Browser b, string field, string fileName, string type, byte[] data, params string[] fields)
-    {
-        var form = b.Form();
-        for (int i = 0; i + 1 < fields.Length; i += 2) form[fields[i]] = fields[i + 1];
-        var body = new MemoryStream();
-        Action<string> write = t => { var bytes = Encoding.UTF8.GetBytes(t); body.Write(bytes, 0, bytes.Length); };
-        foreach (var kv in form) write("--BOUNDARY\r\nContent-Disposition: form-data; name=\"" + kv.Key + "\"\r\n\r\n" + kv.Value + "\r\n");
-        write("--BOUNDARY\r\nContent-Disposition: form-data; name=\"" + field + "\"; filename=\"" + fileName + "\"\r\nContent-Type: " + type + "\r\n\r\n");
-        body.Write(data, 0, data.Length);
-        write("\r\n--BOUNDARY--\r\n");
-        var url = b.Url;
-        var html = Send(url, "multipart/form-data; boundary=BOUNDARY", body.ToArray(), b.Cookies, true);
-        b.Get(url.ToString());
-        return html;
-    }
-
     // A POST whose answer (or, without following redirects, its Location) is returned.
     static string Send(Uri url, string type, byte[] body, CookieContainer cookies, bool follow)
     {
@@ -198,9 +174,9 @@ public class AdminSettingsTests
     {
         var b = Admin();
         b.Get("Admin/AddGuang.aspx");
-        Assert.Contains("上传图片成功", Upload(b, "UpPhoto1", "a.jpg", "image/jpeg", Jpeg, "btnSave1", "上传"));
+        Assert.Contains("上传图片成功", b.Upload("UpPhoto1", "a.jpg", "image/jpeg", Jpeg, "btnSave1", "上传"));
         Assert.Equal(new[] { 591, 118 }, Size(Fetch("Picture/01.jpg")));
-        Assert.Contains("上传图片成功", Upload(b, "UpPhoto2", "b.jpg", "image/jpeg", Jpeg, "btnSave2", "上传"));
+        Assert.Contains("上传图片成功", b.Upload("UpPhoto2", "b.jpg", "image/jpeg", Jpeg, "btnSave2", "上传"));
         Assert.Equal(new[] { 591, 118 }, Size(Fetch("Picture/02.jpg")));
     }
 
@@ -209,8 +185,8 @@ public class AdminSettingsTests
     {
         var b = Admin();
         b.Get("Admin/AddGuang.aspx");
-        Assert.Contains("上传图片的格式必须为.jpg格式", Upload(b, "UpPhoto1", "a.gif", "image/gif", Gif, "btnSave1", "上传"));
-        Assert.Contains("上传图片的大小不能超过200K", Upload(b, "UpPhoto2", "b.jpg", "image/jpeg", Big, "btnSave2", "上传"));
+        Assert.Contains("上传图片的格式必须为.jpg格式", b.Upload("UpPhoto1", "a.gif", "image/gif", Gif, "btnSave1", "上传"));
+        Assert.Contains("上传图片的大小不能超过200K", b.Upload("UpPhoto2", "b.jpg", "image/jpeg", Big, "btnSave2", "上传"));
         b.Post("btnSave1", "上传");
         Assert.Contains("请选择上传图片", b.Html);
     }
@@ -221,7 +197,7 @@ public class AdminSettingsTests
         var b = Admin();
         b.Get("Admin/AddGuang.aspx");
         var link = "http://example.com/" + Db.Unique("ad");
-        var html = Upload(b, "UpPhoto3", "c.gif", "image/gif", Gif, "G_kuan", "90", "G_gao", "200", "G_link", link, "G_tishi", "提示", "BtnDuiLian", "生成广告");
+        var html = b.Upload("UpPhoto3", "c.gif", "image/gif", Gif, "G_kuan", "90", "G_gao", "200", "G_link", link, "G_tishi", "提示", "BtnDuiLian", "生成广告");
         Assert.Contains("添加广告成功", html);
         var script = System.Text.Encoding.UTF8.GetString(Fetch("App_Themes/a.js"));
         var img = Regex.Match(script, "<img src=(Picture/\\d+\\.gif) border=0 width=90 height=200 title=提示>");
@@ -229,7 +205,7 @@ public class AdminSettingsTests
         Assert.Contains("<a href=" + link + " target=_blank>", script);
         Assert.Equal(Gif, Fetch(img.Groups[1].Value));
         // A flash ad needs a flash file: a picture is refused and the script stays as it was.
-        Assert.Contains("请您选择正确的上传文件格式", Upload(b, "UpPhoto3", "c.gif", "image/gif", Gif, b.Name("G_LeiX"), "1", "BtnDuiLian", "生成广告"));
+        Assert.Contains("请您选择正确的上传文件格式", b.Upload("UpPhoto3", "c.gif", "image/gif", Gif, b.Name("G_LeiX"), "1", "BtnDuiLian", "生成广告"));
         Assert.Contains(link, System.Text.Encoding.UTF8.GetString(Fetch("App_Themes/a.js")));
         // Switched on without a file: nothing is written.
         b.Post("BtnDuiLian", "生成广告");
@@ -250,7 +226,7 @@ public class AdminSettingsTests
             b.Get("Admin/OnLineManageX.aspx");
             Assert.Contains(other, b.Text);
             Assert.Contains("disabled", Regex.Match(b.Html, "<input[^>]*name=\"btnEdit\"[^>]*>").Value);
-            b.PostBack(Target(b, name, "lnkEdit"));
+            b.PostBack(b.Target(name, "lnkEdit"));
             Assert.Equal(name, Browser.Attr(Regex.Match(b.Html, "<input[^>]*name=\"txtRealName\"[^>]*>").Value, "value"));
             b.Post("txtRealName", name + "改", "txtCustomQQ", "123456", "btnEdit", "修改");
             Assert.Contains("客服数据修改成功", b.Html);
@@ -271,18 +247,18 @@ public class AdminSettingsTests
             var b = Admin();
             b.Get("Admin/PayMentManage.aspx");
             Assert.Contains(other, b.Text);
-            b.PostBack(Target(b, name, "lnkEdit"));
+            b.PostBack(b.Target(name, "lnkEdit"));
             b.Post("txtPayMentName", name, "txtPayMentDetail", "户名：甲 账号：1", "btnEdit", "修改");
             Assert.Contains("数据修改成功", b.Html);
             Assert.Equal("户名：甲 账号：1", Db.Scalar("select PayMentDetail from wan_PayMent where PayMentName=@p0", name));
-            b.PostBack(Target(b, name, "lnkEdit"));
-            b.Upload("UpPhoto", "bank.gif", Gif, "btnEdit", "修改");
+            b.PostBack(b.Target(name, "lnkEdit"));
+            b.Upload("UpPhoto", "bank.gif", "image/gif", Gif, "btnEdit", "修改");
             var first = (string)Db.Scalar("select Url from wan_PayMent where PayMentName=@p0", name);
             Assert.Matches("^\\\\Picture\\\\\\d+\\.gif$", first);
             Assert.Equal(Gif, Fetch(first.Replace('\\', '/').TrimStart('/')));
             Assert.Contains("<img src='.." + first.Replace('\\', '/') + "'", b.Html);
-            b.PostBack(Target(b, name, "lnkEdit"));
-            b.Upload("UpPhoto", "bank.jpg", Jpeg, "btnEdit", "修改");
+            b.PostBack(b.Target(name, "lnkEdit"));
+            b.Upload("UpPhoto", "bank.jpg", "image/jpeg", Jpeg, "btnEdit", "修改");
             var second = (string)Db.Scalar("select Url from wan_PayMent where PayMentName=@p0", name);
             Assert.NotEqual(first, second);
             Assert.Equal(Jpeg, Fetch(second.Replace('\\', '/').TrimStart('/')));
@@ -301,10 +277,10 @@ public class AdminSettingsTests
         {
             var b = Admin();
             b.Get("Admin/PayMentManage.aspx");
-            b.PostBack(Target(b, name, "lnkEdit"));
+            b.PostBack(b.Target(name, "lnkEdit"));
             b.Post("txtPayMentName", "", "btnEdit", "修改");
             Assert.Contains("银行名称不能为空", b.Html);
-            b.Upload("UpPhoto", "bank.txt", new byte[] { 65 }, "txtPayMentName", name, "txtPayMentDetail", "改", "btnEdit", "修改");
+            b.Upload("UpPhoto", "bank.txt", "text/plain", new byte[] { 65 }, "txtPayMentName", name, "txtPayMentDetail", "改", "btnEdit", "修改");
             Assert.Contains("只能上传图片文件", b.Html);
             Assert.Equal("账号", Db.Scalar("select PayMentDetail from wan_PayMent where PayMentName=@p0", name));
         }
@@ -320,12 +296,12 @@ public class AdminSettingsTests
         {
             var b = Admin();
             b.Get("Admin/PayMentManage.aspx");
-            b.PostBack(Target(b, name, "lnkDefault"));
-            b.PostBack(Target(b, name, "lnkDisabled"));
+            b.PostBack(b.Target(name, "lnkDefault"));
+            b.PostBack(b.Target(name, "lnkDisabled"));
             var row = Db.Table("select IsDefault,IsDisabled from wan_PayMent where PayMentName=@p0", name).Rows[0];
             Assert.Equal(new[] { 1, 1 }, new[] { Convert.ToInt32(row[0]), Convert.ToInt32(row[1]) });
             Assert.Contains(name, new Browser().Get("PayMoney.aspx"));
-            b.PostBack(Target(b, name, "lnkDisabled"));
+            b.PostBack(b.Target(name, "lnkDisabled"));
             Assert.Equal(0, Convert.ToInt32(Db.Scalar("select IsDisabled from wan_PayMent where PayMentName=@p0", name)));
             Assert.DoesNotContain(name, new Browser().Get("PayMoney.aspx"));
             Assert.Equal(0, Convert.ToInt32(Db.Scalar("select IsDefault+IsDisabled from wan_PayMent where PayMentName=@p0", other)));
@@ -342,7 +318,7 @@ public class AdminSettingsTests
             var b = Admin();
             b.Get("Admin/OnLinePayManage.aspx");
             Assert.Contains("2088000000000000", b.Text);
-            b.PostBack(Target(b, "支付宝", "lnkEdit"));
+            b.PostBack(b.Target("支付宝", "lnkEdit"));
             Assert.Contains("alipay-seller@example.com", b.Html);
             var key = Db.Unique("key");
             b.Post("txtOnlineIntro", "2088111122223333", "txtOnlineAccount", "seller@example.org", "txtOnlineKey", key, "btnEdit", "修改");
@@ -360,14 +336,14 @@ public class AdminSettingsTests
             Assert.Contains("partner=2088111122223333", location);
             Assert.Contains("seller_email=seller%40example.org", location);
             Db.Execute("update wan_OnlinePay set IsDefault=1 where OnlinePayID in (1,2)");
-            b.PostBack(Target(b, "网银在线", "lnkDefault"));
+            b.PostBack(b.Target("网银在线", "lnkDefault"));
             Assert.Contains("已关闭", b.Text);
             Assert.Equal(0, Convert.ToInt32(Db.Scalar("select IsDefault from wan_OnlinePay where OnlinePayID=1")));
             Assert.Equal(1, Convert.ToInt32(Db.Scalar("select IsDefault from wan_OnlinePay where OnlinePayID=2")));
-            b.PostBack(Target(b, "网银在线", "lnkDefault"));
+            b.PostBack(b.Target("网银在线", "lnkDefault"));
             Assert.Equal(1, Convert.ToInt32(Db.Scalar("select IsDefault from wan_OnlinePay where OnlinePayID=1")));
             // A partner id and a key are required.
-            b.PostBack(Target(b, "支付宝", "lnkEdit"));
+            b.PostBack(b.Target("支付宝", "lnkEdit"));
             b.Post("txtOnlineKey", "", "btnEdit", "修改");
             Assert.Contains("商户编号和密钥不能为空", b.Html);
             Assert.Equal(key, Db.Scalar("select OnlineKey from wan_OnlinePay where OnlinePayID=2"));
@@ -404,7 +380,7 @@ public class AdminSettingsTests
         {
             var b = Admin();
             b.Get("Admin/dr.aspx");
-            var html = Upload(b, "FileUp", "skin.gif", "image/gif", Gif, "Mname", title, "Path", "Blue", "Button1", "添加");
+            var html = b.Upload("FileUp", "skin.gif", "image/gif", Gif, "Mname", title, "Path", "Blue", "Button1", "添加");
             Assert.Contains("添加模板成功", html);
             var row = Db.Table("select StylePic,StylePath,IsDefault from wang_Style where StyleTitle=@p0", title).Rows[0];
             Assert.Equal(new object[] { "Blue", 0 }, new[] { row[1], Convert.ToInt32(row[2]) });
@@ -413,7 +389,7 @@ public class AdminSettingsTests
 
             b.Get("Admin/mb.aspx");
             Assert.Contains(title, b.Text);
-            b.PostBack(Target(b, title, "Delet"));
+            b.PostBack(b.Target(title, "Delet"));
             Assert.Equal(0, Convert.ToInt32(Db.Scalar("select count(*) from wang_Style where StyleTitle=@p0", title)));
             Assert.ThrowsAny<Exception>(() => Fetch(pic));
         }
@@ -426,9 +402,9 @@ public class AdminSettingsTests
         var title = Db.Unique("皮肤");
         var b = Admin();
         b.Get("Admin/dr.aspx");
-        Assert.Contains("上传的图片格式不正确", Upload(b, "FileUp", "skin.txt", "text/plain", Gif, "Mname", title, "Path", "Blue", "Button1", "添加"));
-        Assert.Contains("上传的图片格式不正确", Upload(b, "FileUp", "skin.txt", "image/gif", Gif, "Mname", title, "Path", "Blue", "Button1", "添加"));
-        Assert.Contains("上传预览图的大小不能超过200KB", Upload(b, "FileUp", "skin.gif", "image/gif", Big, "Mname", title, "Path", "Blue", "Button1", "添加"));
+        Assert.Contains("上传的图片格式不正确", b.Upload("FileUp", "skin.txt", "text/plain", Gif, "Mname", title, "Path", "Blue", "Button1", "添加"));
+        Assert.Contains("上传的图片格式不正确", b.Upload("FileUp", "skin.txt", "image/gif", Gif, "Mname", title, "Path", "Blue", "Button1", "添加"));
+        Assert.Contains("上传预览图的大小不能超过200KB", b.Upload("FileUp", "skin.gif", "image/gif", Big, "Mname", title, "Path", "Blue", "Button1", "添加"));
         Assert.Equal(0, Convert.ToInt32(Db.Scalar("select count(*) from wang_Style where StyleTitle=@p0", title)));
     }
 
@@ -441,19 +417,19 @@ public class AdminSettingsTests
         {
             var b = Admin();
             b.Get("Admin/dr.aspx");
-            Upload(b, "FileUp", "skin.jpg", "image/jpeg", Jpeg, "Mname", first, "Path", "Green", b.Name("moren"), "on", "Button1", "添加");
+            b.Upload("FileUp", "skin.jpg", "image/jpeg", Jpeg, "Mname", first, "Path", "Green", b.Name("moren"), "on", "Button1", "添加");
             Assert.Equal("Green", Db.Scalar("select StylePath from wang_Style where IsDefault=1"));
             b.Get("Admin/mb.aspx");
-            b.PostBack(Target(b, second, "XiTongMoRen"));
+            b.PostBack(b.Target(second, "XiTongMoRen"));
             Assert.Equal(second, Db.Scalar("select StyleTitle from wang_Style where IsDefault=1"));
             Assert.Contains("App_Themes/Red/StyleSheet.css", new Browser().Get("GameOrder.aspx"));
             Assert.Contains("√", Regex.Matches(b.Html, "<tr\\b.*?</tr>", RegexOptions.Singleline).Cast<Match>().First(m => m.Value.Contains(second)).Value);
             // The default skin can't be deleted.
-            b.PostBack(Target(b, second, "Delet"));
+            b.PostBack(b.Target(second, "Delet"));
             Assert.Contains("不能删除系统默认模板", b.Text);
             Assert.Equal(1, Convert.ToInt32(Db.Scalar("select count(*) from wang_Style where StyleTitle=@p0", second)));
             b.Get("Admin/mb.aspx");
-            b.PostBack(Target(b, first, "Delet"));
+            b.PostBack(b.Target(first, "Delet"));
             Assert.Equal(0, Convert.ToInt32(Db.Scalar("select count(*) from wang_Style where StyleTitle=@p0", first)));
         }
         finally

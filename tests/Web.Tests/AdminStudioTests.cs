@@ -1,6 +1,4 @@
 using System;
-using System.Security.Cryptography;
-using System.Text;
 using System.Text.RegularExpressions;
 using Site;
 using Xunit;
@@ -18,12 +16,11 @@ public class AdminStudioTests : IDisposable
         foreach (var t in titles) Db.Execute("delete from wan_LeaveWord where LeaveTitle=@p0 and LeaveTime>@p1", t, DateTime.Now.AddYears(10));
     }
 
-    static string Hash(string pw) => BitConverter.ToString(MD5.Create().ComputeHash(Encoding.Unicode.GetBytes(pw)));
 
     /// A studio (wan_Users + wan_Practice, password "pw"); returns its wan_Users.UserID.
     static int Studio(string name, int state = 0)
     {
-        Db.Execute("insert into wan_Users (UserName,Password,State) values (@p0,@p1,@p2)", name, Hash("pw"), state);
+        Db.Execute("insert into wan_Users (UserName,Password,State) values (@p0,@p1,@p2)", name, Db.Hash("pw"), state);
         Db.Execute("insert into wan_Practice (UserID,PracticeName,AddressID,PracticeRealName,BankID,PracticeQQ) " +
             "select UserID,@p0,1,'张三',2,'12345' from wan_Users where UserName=@p0", name);
         return UserId(name);
@@ -47,17 +44,7 @@ public class AdminStudioTests : IDisposable
         return Convert.ToInt32(Db.Scalar("select max(LeaveID) from wan_LeaveWord where LeaveTitle=@p0", title));
     }
 
-    /// The table row (from its "<tr") that holds the marker.
-    static string Row(Browser b, string marker)
-    {
-        foreach (var tr in Regex.Split(b.Html, "<tr")) if (tr.Contains(marker)) return tr;
-        throw new InvalidOperationException("no row with " + marker + " on " + b.Url);
-    }
-
-    static string Target(Browser b, string marker, string id) =>
-        Regex.Match(Row(b, marker), "__doPostBack\\((?:'|&#39;)([^'&]*\\$" + id + ")").Groups[1].Value;
-
-    static string Box(Browser b, string marker) => Regex.Match(Row(b, marker), "name=\"([^\"]*\\$xuanze)\"").Groups[1].Value;
+    static string Box(Browser b, string marker) => Regex.Match(b.Row(marker), "name=\"([^\"]*\\$xuanze)\"").Groups[1].Value;
 
     /// The studio list searched by name (XChoose 2), so only studios whose name holds the text show.
     static Browser Studios(string name)
@@ -85,10 +72,10 @@ public class AdminStudioTests : IDisposable
         Db.Execute("insert into wan_Business (PracticeID,PracticeName,ShengHe,GameTask) values (@p0,@p1,1,'5天等级从1到10'),(@p0,@p1,0,'5天等级从1到10')", PracticeId(a), a);
         var b = Studios(p);
         Assert.Contains("共2条记录", b.Text);
-        Assert.Contains("待审核", Row(b, a));
-        Assert.Contains("newshowddN.aspx?PracticeID=" + PracticeId(a) + "' target='right'style='color:#FF0000'>共1条", Row(b, a));
-        Assert.Contains("已审核", Row(b, c));
-        Assert.Contains("无订单", Row(b, c));
+        Assert.Contains("待审核", b.Row(a));
+        Assert.Contains("newshowddN.aspx?PracticeID=" + PracticeId(a) + "' target='right'style='color:#FF0000'>共1条", b.Row(a));
+        Assert.Contains("已审核", b.Row(c));
+        Assert.Contains("无订单", b.Row(c));
     }
 
     [Fact]
@@ -150,7 +137,7 @@ public class AdminStudioTests : IDisposable
         var id = Studio(a);
         Db.Execute("insert into wan_PGame (PracticeID,GameName) values (@p0,'魔兽世界'),(@p0,'梦幻西游')", PracticeId(a));
         var b = Studios(a);
-        b.PostBack(Target(b, "<td>" + a + "</td>", "KanZiLiao"));
+        b.PostBack(b.Target("<td>" + a + "</td>", "KanZiLiao"));
         Assert.EndsWith("/Admin/newshowN.aspx?UserID=" + id, b.Url.PathAndQuery);
         foreach (var s in new[] { a, "北京", "张三", "12345", "中国农业银行", "待审核", "魔兽世界", "梦幻西游" }) Assert.Contains(s, b.Text);
         b.Get("Admin/newshowN.aspx?UserID=abc");
@@ -163,7 +150,7 @@ public class AdminStudioTests : IDisposable
         var p = Db.Unique("de"); string a = p + "a", c = p + "c";
         Studio(a); Studio(c);
         var b = Studios(p);
-        b.PostBack(Target(b, a, "Delet"));
+        b.PostBack(b.Target(a, "Delet"));
         Assert.DoesNotContain(a, b.Text); Assert.Contains(c, b.Text);
         Assert.Equal(0, Int("select count(*) from wan_Users where UserName=@p0", a));
         Assert.Equal(0, Int("select count(*) from wan_Practice where PracticeName=@p0", a));
@@ -178,7 +165,7 @@ public class AdminStudioTests : IDisposable
         var b = Studios(p);
         b.Post(Box(b, a), "on", Box(b, c), "on", "BatchHenHe", "审核");
         Assert.Equal(1, State(a)); Assert.Equal(1, State(c));
-        Assert.Contains("已审核", Row(b, a));
+        Assert.Contains("已审核", b.Row(a));
         var f = new Browser();
         Assert.True(FrontLogin(f, a));
         Assert.Equal(a, f.Cookies.GetCookies(Browser.Root)["UserName"].Value);
@@ -242,7 +229,7 @@ public class AdminStudioTests : IDisposable
         }
         var name = Db.Unique("ad");
         Db.Execute("insert into wan_Role (RoleName,RoleNo) values (@p0,',1000,')", name);
-        Db.Execute("insert into wan_Admin (UserName,Password,RoleID) select @p0,@p1,RoleID from wan_Role where RoleName=@p0", name, Hash("pw"));
+        Db.Execute("insert into wan_Admin (UserName,Password,RoleID) select @p0,@p1,RoleID from wan_Role where RoleName=@p0", name, Db.Hash("pw"));
         var b = new Browser().LoginAdmin(name, "pw");
         foreach (var page in new[] { "Admin/dlb.aspx", "Admin/ly.aspx", "Admin/wzlz.aspx" })
         {
@@ -267,7 +254,7 @@ public class AdminStudioTests : IDisposable
         var b = new Browser().LoginAdmin();
         b.Get("Admin/ly.aspx");
         Assert.Contains("留言管理首页", b.Text);
-        var row = Row(b, title);
+        var row = b.Row(title);
         Assert.Contains("代练吧", row); Assert.Contains(">NO<", row); Assert.Contains(">否<", row);
         Assert.Contains("lyshowN.aspx?LeaveID=" + Int("select LeaveID from wan_LeaveWord where LeaveTitle=@p0", title), row);
     }
@@ -289,7 +276,7 @@ public class AdminStudioTests : IDisposable
         Assert.Contains(unread, b.Text); Assert.Contains(read, b.Text); Assert.DoesNotContain(replied, b.Text); Assert.DoesNotContain(sent, b.Text);
         b.PostBack("LinkButton1");
         Assert.Contains(sent, b.Text); Assert.DoesNotContain(unread, b.Text);
-        Assert.Contains("../DLPage.aspx?ID=" + PracticeId(a), Row(b, sent));
+        Assert.Contains("../DLPage.aspx?ID=" + PracticeId(a), b.Row(sent));
     }
 
     [Fact]
@@ -299,7 +286,7 @@ public class AdminStudioTests : IDisposable
         Message(m1, 0, 0); Message(m2, 0, 0); Message(m3, 0, 0);
         var b = new Browser().LoginAdmin();
         b.Get("Admin/ly.aspx");
-        b.PostBack(Target(b, m1, "Delet"));
+        b.PostBack(b.Target(m1, "Delet"));
         Assert.DoesNotContain(m1, b.Text);
         b.Post(Box(b, m2), "on", Box(b, m3), "on", "BatchDele", "删除所选留言");
         Assert.Equal(0, Int("select count(*) from wan_LeaveWord where LeaveTitle like @p0", p + "%"));
@@ -311,9 +298,9 @@ public class AdminStudioTests : IDisposable
         var a = Db.Unique("lx"); var title = a + "旧信";
         Message(title, 0, Studio(a));
         var b = Studios(a);
-        b.PostBack(Target(b, "<td>" + a + "</td>", "Delet"));
+        b.PostBack(b.Target("<td>" + a + "</td>", "Delet"));
         b.Get("Admin/ly.aspx");
-        Assert.Contains("查无此人", Row(b, title));
+        Assert.Contains("查无此人", b.Row(title));
         b.Get("Admin/lyshowN.aspx?LeaveID=" + Int("select LeaveID from wan_LeaveWord where LeaveTitle=@p0", title));
         Assert.Contains("查无此人", b.Text);
     }
@@ -394,7 +381,7 @@ public class AdminStudioTests : IDisposable
         var b = new Browser().LoginAdmin();
         b.Get("Admin/wzlz.aspx");
         Assert.Matches("<input[^>]*name=\"btnEdit\"[^>]*disabled", b.Html);
-        b.PostBack(Target(b, "wzlz.aspx?id=" + id + "'", "editBtn"));
+        b.PostBack(b.Target("wzlz.aspx?id=" + id + "'", "editBtn"));
         b.Post("txtReplyContent", "谢谢您的支持", "btnEdit", "回复");
         Assert.Contains("回复信息成功", b.Html);
         var row = Db.Table("select IsReply,ReplyContent,ReplyUserID from wan_LeaveWord where LeaveID=@p0", id).Rows[0];
@@ -410,7 +397,7 @@ public class AdminStudioTests : IDisposable
         var b = new Browser().LoginAdmin();
         b.Get("Admin/wzlz.aspx");
         Assert.Contains("return slcNo_click();", Regex.Match(b.Html, "<input[^>]*name=\"btnDelete\"[^>]*>").Value);
-        b.PostBack(Target(b, "wzlz.aspx?id=" + a + "'", "deleteBtn"));
+        b.PostBack(b.Target("wzlz.aspx?id=" + a + "'", "deleteBtn"));
         Assert.Contains("数据删除成功", b.Html);
         Assert.Equal(0, Int("select count(*) from wan_LeaveWord where LeaveID=@p0", a));
         b.Post("checkboxname", c + "," + d, "btnDelete", "删除所选");

@@ -1,8 +1,6 @@
 using System;
 using System.Linq;
 using System.Net;
-using System.Security.Cryptography;
-using System.Text;
 using Site;
 using Xunit;
 
@@ -12,13 +10,10 @@ public class FrontFrameTests
     const string C = "ctl00$CenterContent$";
     const string L = "ctl00$user$";
 
-    static string Hash(string password) =>
-        BitConverter.ToString(MD5.Create().ComputeHash(Encoding.Unicode.GetBytes(password)));
-
     static string MakeStudio(int state, string password = "secret1")
     {
         var name = Db.Unique("st");
-        Db.Execute("insert into wan_Users (UserName, Password, State) values (@p0, @p1, @p2)", name, Hash(password), state);
+        Db.Execute("insert into wan_Users (UserName, Password, State) values (@p0, @p1, @p2)", name, Db.Hash(password), state);
         return name;
     }
 

@@ -41,6 +41,8 @@ namespace Site
             BitConverter.ToString(System.Security.Cryptography.MD5.Create().ComputeHash(System.Text.Encoding.Unicode.GetBytes(password)));
 
         /// <summary>A name no earlier run has used, for the rows a test makes.</summary>
-        public static string Unique(string prefix) => prefix + DateTime.Now.ToString("MMddHHmmssfff") + new Random().Next(100, 999);
+        public static string Unique(string prefix) => prefix + DateTime.Now.ToString("MMddHHmmssfff") + System.Threading.Interlocked.Increment(ref made);
+
+        static int made = 100;
     }
 }

@@ -72,7 +72,6 @@ namespace SqlServerStandIn
         static readonly Regex DateDiffDay = new Regex(@"\bdatediff\s*\(\s*(?:day|dd|d)\s*,",
             RegexOptions.IgnoreCase | RegexOptions.Compiled);
         // Session options a SQL Server client may send on its own (SET FMTONLY ON for schema-only reads, ...).
-        // Session options a SQL Server client may send on its own (SET FMTONLY ON for schema-only reads, ...).
         static readonly Regex SetOption = new Regex(
             @"(?<=^|[;\s])SET\s+(?:(?:FMTONLY|NO_BROWSETABLE|NOCOUNT|XACT_ABORT|ARITHABORT|QUOTED_IDENTIFIER|CONCAT_NULL_YIELDS_NULL|" +
             @"NUMERIC_ROUNDABORT|IMPLICIT_TRANSACTIONS|CURSOR_CLOSE_ON_COMMIT|ANSI_\w+)\s+(?:ON|OFF)|TEXTSIZE\s+-?\d+|DATEFORMAT\s+[a-z]{3}|" +

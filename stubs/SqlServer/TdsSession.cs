@@ -1,4 +1,4 @@
-// One client connection: TDS 7.4 requests in (PRELOGIN, LOGIN7, SQL batch, RPC, attention),
+// Part of the SQL Server stand-in (see Program.cs). One client connection: TDS 7.4 requests in (PRELOGIN, LOGIN7, SQL batch, RPC, attention),
 // MariaDB calls made on the session's own MySqlConnection, TDS tokens out.
 using System;
 using System.Collections.Generic;

@@ -5,7 +5,7 @@
   游戏：<asp:DropDownList ID="ddlGame" runat="server" OnSelectedIndexChanged="ddlGame_SelectedIndexChanged" />
   地区：<asp:DropDownList ID="ddlAddress" runat="server" OnSelectedIndexChanged="ddlAddress_SelectedIndexChanged" />
   工作室名称：<asp:TextBox ID="txtPracticeName" runat="server" Width="120" />
-  <asp:ImageButton ID="btnSearch" runat="server" AlternateText="搜索" OnClick="btnSearch_Click" />
+  <asp:ImageButton ID="btnSearch" runat="server" AlternateText="搜索" ImageUrl="~/images/search.png" OnClick="btnSearch_Click" />
 </div>
 <div>
   按地区：<asp:DataList ID="dlAddress" runat="server" RepeatDirection="Horizontal" RepeatLayout="Flow">
@@ -34,6 +34,6 @@
   <asp:LinkButton ID="LastPage" runat="server" OnClick="LastPage_Click" Text="尾页" />
   <asp:Label ID="FenList" runat="server" />
   <asp:TextBox ID="FreePage" runat="server" Width="30" />
-  <asp:Button ID="GoToPage" runat="server" Text="GO" OnClick="GoToPage_Click" />
+  <asp:Button ID="GoToPage" runat="server" Text="GO" OnClick="GoToPage_Click" EnableViewState="false" />
 </div>
 </asp:Content>

@@ -49,6 +49,7 @@
   </asp:DataList>
 </td>
 <td id="center" valign="top">
+  <img src="Picture/01.jpg" alt="" /><br />
   <table cellspacing="0" cellpadding="3">
     <tr>
       <td id="Cell1" runat="server" class="SelectedTopBorder"><asp:LinkButton ID="LBView1" runat="server" Text="最新订单" OnClick="LBView1_Click" /></td>
@@ -100,6 +101,7 @@
       </table>
     </asp:View>
   </asp:MultiView>
+  <img src="Picture/02.jpg" alt="" />
 </td>
 <td id="right" valign="top" width="200">
   <div class="title">网站公告</div>
@@ -125,5 +127,6 @@
   <asp:Literal ID="Literal1" runat="server" />
 </div>
 </form>
+<script type="text/javascript" src="App_Themes/a.js"></script>
 </body>
 </html>

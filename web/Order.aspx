@@ -34,7 +34,7 @@
   <tr><td>代练价格：</td><td><asp:TextBox ID="txtPay" runat="server" Width="60" />元</td></tr>
   <tr><td>点卡：</td><td><asp:RadioButtonList ID="rbtCard" runat="server" RepeatDirection="Horizontal" RepeatLayout="Flow">
     <asp:ListItem>顾客提供</asp:ListItem><asp:ListItem>工作室提供</asp:ListItem></asp:RadioButtonList></td></tr>
-  <tr><td>代练协议：</td><td><asp:TextBox ID="txtAgreemet" runat="server" TextMode="MultiLine" Rows="4" Columns="50" /></td></tr>
+  <tr><td><a href="DOrder.aspx" target="_blank">代练协议</a>：</td><td><asp:TextBox ID="txtAgreemet" runat="server" TextMode="MultiLine" Rows="4" Columns="50" /></td></tr>
   <tr><td></td><td><asp:Button ID="btnUpLoad" runat="server" Text="提交订单" OnClick="btnUpLoad_Click" /></td></tr>
 </table>
 <div id="footer"><asp:Literal ID="Literal1" runat="server" /></div>

@@ -86,7 +86,7 @@ public partial class AllMoveMent : System.Web.UI.Page
         else
         {
             labCurrentIndex.Visible = true;
-            labCurrentIndex.Text = "第" + (grvMoveMent.PageIndex + 1) + "页,共" + grvMoveMent.Rows.Count+ "条" + "/" + grvMoveMent.PageCount + "页";
+            labCurrentIndex.Text = "第" + (grvMoveMent.PageIndex + 1) + "页,共" + ((DataView)grvMoveMent.DataSource).Count+ "条" + "/" + grvMoveMent.PageCount + "页";
             btnNext.Enabled = true;
             btnPrev.Enabled = true;
             btnLast.Enabled = true;

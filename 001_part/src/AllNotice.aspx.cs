@@ -72,10 +72,6 @@ public partial class AllNotice : System.Web.UI.Page
         }
         this.BindMoveMent();
     }
-    /// <summary>
-    /// Rows.Count is the number of rows on the current page only, so the "条" total in the label is
-    /// per page.
-    /// </summary>
     private void ShowStatsPage()
     {
         if (grvMoveMent.Rows.Count < 1)
@@ -89,7 +85,7 @@ public partial class AllNotice : System.Web.UI.Page
             return;
         }
         labCurrentIndex.Visible = true;
-        labCurrentIndex.Text = "第" + (grvMoveMent.PageIndex + 1) + "页,共" + grvMoveMent.Rows.Count + "条/" + grvMoveMent.PageCount + "页";
+        labCurrentIndex.Text = "第" + (grvMoveMent.PageIndex + 1) + "页,共" + ((DataView)grvMoveMent.DataSource).Count + "条/" + grvMoveMent.PageCount + "页";
         btnNext.Enabled = true;
         btnPrev.Enabled = true;
         btnLast.Enabled = true;

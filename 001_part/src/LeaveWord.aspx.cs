@@ -120,7 +120,7 @@ public partial class LeaveWord : System.Web.UI.Page
             return;
         }
         labCurrentIndex.Visible = true;
-        labCurrentIndex.Text = "第" + (grvLeaveWord.PageIndex + 1) + "页,共" + grvLeaveWord.Rows.Count + "条/" + grvLeaveWord.PageCount + "页";
+        labCurrentIndex.Text = "第" + (grvLeaveWord.PageIndex + 1) + "页,共" + ((DataSet)grvLeaveWord.DataSource).Tables[0].Rows.Count + "条/" + grvLeaveWord.PageCount + "页";
         btnNext.Enabled = true;
         btnPrev.Enabled = true;
         btnLast.Enabled = true;

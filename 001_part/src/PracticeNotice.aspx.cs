@@ -99,7 +99,7 @@ public partial class PracticeNotice : System.Web.UI.Page
         else
         {
             labCurrentIndex.Visible = true;
-            labCurrentIndex.Text = "第" + (grvNotice.PageIndex + 1) + "页,共" + grvNotice.Rows.Count + "条" + "/" + grvNotice.PageCount + "页";
+            labCurrentIndex.Text = "第" + (grvNotice.PageIndex + 1) + "页,共" + ((DataView)grvNotice.DataSource).Count + "条" + "/" + grvNotice.PageCount + "页";
             btnNext.Enabled = true;
             btnPrev.Enabled = true;
             btnLast.Enabled = true;

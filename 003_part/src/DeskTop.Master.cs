@@ -21,6 +21,7 @@ public partial class DeskTop : System.Web.UI.MasterPage
     {
         BinddlNotice();
         BinddlHelp();
+        AdminSite a = new AdminSite();
         if (!Page.IsPostBack)
         {
             wan_Company company = new wan_Company();
@@ -31,11 +32,10 @@ public partial class DeskTop : System.Web.UI.MasterPage
             }
             dr.Close();
 
-            AdminSite a = new AdminSite();
             Literal1.Text = a.WriteWWW().ToString();
             mycss.InnerHtml = a.GetCssPass().ToString();
-            mycss.Title = a.GetTitle().ToString();
         }
+        mycss.Title = a.GetTitle().ToString();
     }
     private void BinddlNotice()
     {

@@ -212,7 +212,7 @@ public partial class _Default : System.Web.UI.Page,IRequiresSessionState
 
     protected void lbSearch_Click(object sender, EventArgs e)
     {
-        if (this.ddlSearch.SelectedIndex == 0 && txtSearchOrder.Text == "")
+        if (this.ddlSearch.SelectedIndex == 0 || txtSearchOrder.Text == "")
         {
             Response.Redirect("~/Error/Msg.aspx?ErrorUrl=6");
 

@@ -225,7 +225,7 @@ public partial class Admin_NoticeManageX:System.Web.UI.Page {
     
     private void ShowStatsPage()
     {
-        this.labCurrentIndex.Text = "第" + (grvNotice.PageIndex + 1) + "页,共" + grvNotice.Rows.Count + "条/" + grvNotice.PageCount + "页";
+        this.labCurrentIndex.Text = "第" + (grvNotice.PageIndex + 1) + "页,共" + ((DataView)grvNotice.DataSource).Count + "条/" + grvNotice.PageCount + "页";
     }
 
     protected void btnGO_Click(object sender, EventArgs e)

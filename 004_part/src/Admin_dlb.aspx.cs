@@ -127,7 +127,7 @@ public partial class Admin_dlb : System.Web.UI.Page
         switch (int.Parse(xuanze))
         {
             case 1:
-                if (!Admin_SQL.IsNumeric(guanjian))
+                if (guanjian == "" || !Admin_SQL.IsNumeric(guanjian))
                 { guanjian = "0"; }
                 Session["str"] = "select PracticeID,PracticeName,AddressName,PracticeRealName,wan_Users.State as State,wan_Users.UserID as UserID from wan_Users,wan_Practice,wan_Address where wan_Users.UserID=wan_Practice.UserID and wan_Address.AddressID=wan_Practice.AddressID and wan_Practice.PracticeID=" + guanjian.ToString() + " order by wan_Users.UserID desc";
                 break;
@@ -135,7 +135,7 @@ public partial class Admin_dlb : System.Web.UI.Page
                 Session["str"] = "select PracticeID,PracticeName,AddressName,PracticeRealName,wan_Users.State as State,wan_Users.UserID as UserID from wan_Users,wan_Practice,wan_Address where wan_Users.UserID=wan_Practice.UserID and wan_Address.AddressID=wan_Practice.AddressID and wan_Practice.PracticeName like '%" + guanjian.ToString() + "%' order by wan_Users.UserID desc";
                 break;
             case 3:
-                if (!Admin_SQL.IsNumeric(guanjian))
+                if (guanjian == "" || !Admin_SQL.IsNumeric(guanjian))
                 { guanjian = "0"; }
                 Session["str"] = "select wan_Practice.PracticeID,wan_Practice.PracticeName,AddressName,wan_Users.State as State,PracticeRealName,wan_Users.UserID as UserID from wan_Users,wan_Practice,wan_Address,wan_Business where wan_Users.UserID=wan_Practice.UserID and wan_Address.AddressID=wan_Practice.AddressID and wan_Business.PracticeID=wan_Practice.PracticeID and wan_Business.BusinessID=" + guanjian.ToString() + " order by wan_Users.UserID desc";
                 break;

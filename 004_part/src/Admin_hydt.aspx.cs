@@ -122,7 +122,7 @@ public partial class Admin_hydt : System.Web.UI.Page
     }
     private void ShowStatsPage()
     {
-        labCurrentIndex.Text = "第" + (grvMoveMent.PageIndex + 1) + "页,共" + grvMoveMent.Rows.Count + "条/" + grvMoveMent.PageCount + "页";
+        labCurrentIndex.Text = "第" + (grvMoveMent.PageIndex + 1) + "页,共" + ((DataView)grvMoveMent.DataSource).Count + "条/" + grvMoveMent.PageCount + "页";
     }
     protected void btnGO_Click(object sender, EventArgs e)
     {

@@ -194,7 +194,7 @@ public partial class Admin_ml : System.Web.UI.Page
 
     private void ShowStatsPage()
     {
-        labCurrentIndex.Text = "第" + (grvGame.PageIndex + 1) + "页,共" + grvGame.Rows.Count + "条/" + grvGame.PageCount + "页";
+        labCurrentIndex.Text = "第" + (grvGame.PageIndex + 1) + "页,共" + ((DataView)grvGame.DataSource).Count + "条/" + grvGame.PageCount + "页";
     }
 
     protected void btnGO_Click(object sender, EventArgs e)

@@ -191,8 +191,7 @@ public partial class Admin_cjwt : System.Web.UI.Page
     }
     private void ShowStatsPage()
     {
-        // Rows.Count is the number of rows on the current page, not the total number of entries.
-        labCurrentIndex.Text = "第" + (grvHelp.PageIndex + 1) + "页,共" + grvHelp.Rows.Count + "条/" + grvHelp.PageCount + "页";
+        labCurrentIndex.Text = "第" + (grvHelp.PageIndex + 1) + "页,共" + ((DataView)grvHelp.DataSource).Count + "条/" + grvHelp.PageCount + "页";
     }
 
     protected void btnGO_Click(object sender, EventArgs e)

@@ -183,7 +183,7 @@ public partial class Admin_wzlz : System.Web.UI.Page
     /// </summary>
     private void ShowStatsPage()
     {
-        labCurrentIndex.Text = "第" + (grvLeaveword.PageIndex + 1) + "页,共" + grvLeaveword.Rows.Count + "条/" + grvLeaveword.PageCount + "页";          //显示页数
+        labCurrentIndex.Text = "第" + (grvLeaveword.PageIndex + 1) + "页,共" + ((DataView)grvLeaveword.DataSource).Count + "条/" + grvLeaveword.PageCount + "页";          //显示页数
     }
     protected void btnGO_Click(object sender, EventArgs e)
     {

@@ -17,10 +17,9 @@ Partial Class User_UserQuestion
 
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
         User_Cookie.OutTime()
-        ' Runs on every request, postbacks included, so each pager handler binds a second time
-        ' after changing PageIndex. Here PageIndex still holds the value kept from the previous
-        ' request.
-        GridViewData()
+        If Not IsPostBack Then
+            GridViewData()
+        End If
     End Sub
 
     Protected Sub GridView1_RowDataBound(ByVal sender As Object, ByVal e As GridViewRowEventArgs) Handles GridView1.RowDataBound

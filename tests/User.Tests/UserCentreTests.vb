@@ -400,10 +400,17 @@ Public Class UserCentreTests
     Public Sub HelpsForStudiosAreListed()
         Dim s = NewStudio()
         Dim mine = Db.Unique("帮助"), forCustomers = Db.Unique("顾客帮助")
+        For i = 1 To 10
+            Db.Execute("insert wan_Help (HelpTitle,HelpBody,ToWho) values (@p0,'x',1)", mine & "-" & i)
+        Next
         Db.Execute("insert wan_Help (HelpTitle,HelpBody,ToWho) values (@p0,'怎样接单',1),(@p1,'x',0)", mine, forCustomers)
         s.B.Get("User/UserQuestion.aspx")
         Assert.Contains(mine, s.B.Html)
         Assert.Contains("怎样接单", s.B.Html)
         Assert.DoesNotContain(forCustomers, s.B.Html)
+        s.B.Post("TOGO_text", "2", "TOGO", "GO") ' newest first: the eleventh is on page 2
+        Assert.Contains("当前为2页", s.B.Html)
+        Assert.Contains(mine & "-1<", s.B.Html)
+        Assert.DoesNotContain(">" & mine & "<", s.B.Html)
     End Sub
 End Class

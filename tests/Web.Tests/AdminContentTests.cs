@@ -155,7 +155,7 @@ public class AdminContentTests
         for (int i = 0; i < 11; i++) Insert(p, prefix + i);
         var b = new Browser().LoginAdmin();
         b.Get("Admin/" + p.Page + ".aspx");
-        Assert.StartsWith("第1页,共10条/", PageLabel(b));
+        Assert.StartsWith("第1页,共" + Db.Scalar("select count(*) from " + p.Table) + "条/", PageLabel(b)); // every row, not those of the page
         var pages = int.Parse(Regex.Match(PageLabel(b), "/(\\d+)页").Groups[1].Value);
         Assert.True(pages >= 2);
         b.PostBack("btnNext");

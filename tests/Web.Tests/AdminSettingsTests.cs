@@ -178,6 +178,9 @@ public class AdminSettingsTests
         Assert.Equal(new[] { 591, 118 }, Size(Fetch("Picture/01.jpg")));
         Assert.Contains("上传图片成功", b.Upload("UpPhoto2", "b.jpg", "image/jpeg", Jpeg, "btnSave2", "上传"));
         Assert.Equal(new[] { 591, 118 }, Size(Fetch("Picture/02.jpg")));
+        var home = new Browser().Get("");
+        Assert.Contains("<img src=\"Picture/01.jpg\"", home);
+        Assert.Contains("<img src=\"Picture/02.jpg\"", home);
     }
 
     [Fact]
@@ -199,6 +202,7 @@ public class AdminSettingsTests
         var link = "http://example.com/" + Db.Unique("ad");
         var html = b.Upload("UpPhoto3", "c.gif", "image/gif", Gif, "G_kuan", "90", "G_gao", "200", "G_link", link, "G_tishi", "提示", "BtnDuiLian", "生成广告");
         Assert.Contains("添加广告成功", html);
+        Assert.Contains("<script type=\"text/javascript\" src=\"App_Themes/a.js\"></script>", new Browser().Get("")); // the home page runs it
         var script = System.Text.Encoding.UTF8.GetString(Fetch("App_Themes/a.js"));
         var img = Regex.Match(script, "<img src=(Picture/\\d+\\.gif) border=0 width=90 height=200 title=提示>");
         Assert.True(img.Success, script);
@@ -241,7 +245,7 @@ public class AdminSettingsTests
     public void PayMentManageEditsABankAccountAndReplacesItsPicture()
     {
         string name = Db.Unique("测试银行"), other = Db.Unique("测试银行");
-        Db.Execute("insert into wan_PayMent (PayMentName,PayMentDetail,Url,IsDefault,IsDisabled) values (@p0,'账号1','',0,0),(@p1,'账号2','',0,0)", name, other);
+        Db.Execute("insert into wan_PayMent (PayMentName,PayMentDetail,Url,IsDefault,IsDisabled) values (@p0,'账号1','',0,1),(@p1,'账号2','',0,0)", name, other);
         try
         {
             var b = Admin();
@@ -262,6 +266,7 @@ public class AdminSettingsTests
             var second = (string)Db.Scalar("select Url from wan_PayMent where PayMentName=@p0", name);
             Assert.NotEqual(first, second);
             Assert.Equal(Jpeg, Fetch(second.Replace('\\', '/').TrimStart('/')));
+            Assert.Contains("<img src='" + second.Replace('\\', '/').TrimStart('/') + "'", new Browser().Get("PayMoney.aspx"));
             Assert.ThrowsAny<Exception>(() => Fetch(first.Replace('\\', '/').TrimStart('/')));
             Assert.Equal("账号2", Db.Scalar("select PayMentDetail from wan_PayMent where PayMentName=@p0", other));
         }
@@ -389,6 +394,8 @@ public class AdminSettingsTests
 
             b.Get("Admin/mb.aspx");
             Assert.Contains(title, b.Text);
+            Assert.Contains("src='../Picture/x_Win.gif'", b.Html); // the seeded default skin's preview
+            Assert.NotEmpty(Fetch("Picture/x_Win.gif"));
             b.PostBack(b.Target(title, "Delet"));
             Assert.Equal(0, Convert.ToInt32(Db.Scalar("select count(*) from wang_Style where StyleTitle=@p0", title)));
             Assert.ThrowsAny<Exception>(() => Fetch(pic));

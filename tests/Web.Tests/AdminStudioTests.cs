@@ -108,8 +108,11 @@ public class AdminStudioTests : IDisposable
         Assert.Contains("共1条记录", b.Text); Assert.Contains(a, b.Text);
         b.Post("XChoose", "3", "GuanJianZi", order.ToString(), "ChaXun", "查询");
         Assert.Contains("共1条记录", b.Text); Assert.Contains(c, b.Text); Assert.Contains("张三", b.Text);
-        b.Post("XChoose", "1", "GuanJianZi", "abc", "ChaXun", "查询"); // not a number: searched as 0
-        Assert.Contains("共0条记录", b.Text); Assert.Contains("没有代练吧记录", b.Text);
+        foreach (var (type, keyword) in new[] { ("1", "abc"), ("1", ""), ("3", "") }) // not a number, or empty: searched as 0
+        {
+            b.Post("XChoose", type, "GuanJianZi", keyword, "ChaXun", "查询");
+            Assert.Contains("共0条记录", b.Text); Assert.Contains("没有代练吧记录", b.Text);
+        }
     }
 
     [Fact]
@@ -414,6 +417,7 @@ public class AdminStudioTests : IDisposable
         Assert.Contains(p + "20", b.Text); Assert.DoesNotContain(p + "10", b.Text);
         b.PostBack("lnkNext");
         Assert.Contains("第2页", b.Text); Assert.Contains(p + "10", b.Text);
+        Assert.Contains("共" + Int("select count(*) from wan_LeaveWord where ToWho=2") + "条", b.Text);
         b.PostBack("lnkFirst");
         Assert.Contains("第1页", b.Text);
         b.Post("txtGoPage", "2", "btnGO", "GO");

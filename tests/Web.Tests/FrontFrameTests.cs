@@ -77,6 +77,7 @@ public class FrontFrameTests
         var b = Login(name, "secret1");
         Assert.Equal(name, Cookie(b, "UserName"));
         Assert.Contains("欢迎您， " + name, b.Text);
+        Assert.Contains("<title>\n\t" + Db.Scalar("select CompanyTitle from wan_Company"), b.Html.Replace("\r", "")); // kept after a postback
         Assert.Contains("href=\"User/User_index.aspx\"", b.Html);
         var row = Db.Table("select LoginTimes, LastLoginIP, LastLoginTime from wan_Users where UserName=@p0", name).Rows[0];
         Assert.Equal(1, Convert.ToInt32(row["LoginTimes"]));
@@ -111,7 +112,7 @@ public class FrontFrameTests
         var done = Id(insert, select, id2, "3天等级从1到30", 0, -1, 1, "b" + g1);
         var later = Id(insert, select, id2, "3天等级从1到30", 0, 2, 0, "c" + g1);
         var b = new Browser();
-        b.Get("Default.aspx");
+        b.Get(""); // the bare root address opens the home page
         Assert.Contains("href='DLSearch.aspx?ID=" + id1 + "&amp;name=", b.Html);
         Assert.Contains(g2, b.Text);
         Assert.Contains(running + " " + g1 + " 5天等级从1到60 a" + g1 + " " + DateTime.Now.ToString("yyyy-MM-dd") + " 代练中", b.Text);
@@ -177,9 +178,12 @@ public class FrontFrameTests
         b.Get("Default.aspx");
         b.Post("ddlSearch", "2", "txtSearchOrder", "123456", "__EVENTTARGET", "lbSearch");
         Assert.Equal("/GameSearch.aspx?QQ=123456", b.Url.PathAndQuery);
-        b.Get("Default.aspx");
-        b.Post("ddlSearch", "0", "txtSearchOrder", "", "__EVENTTARGET", "lbSearch");
-        Assert.Equal("/Error/Msg.aspx?ErrorUrl=6", b.Url.PathAndQuery);
+        foreach (var (type, text) in new[] { ("0", "12"), ("1", "") })
+        {
+            b.Get("Default.aspx");
+            b.Post("ddlSearch", type, "txtSearchOrder", text, "__EVENTTARGET", "lbSearch");
+            Assert.Equal("/Error/Msg.aspx?ErrorUrl=6", b.Url.PathAndQuery);
+        }
     }
 
     [Fact]
@@ -198,6 +202,9 @@ public class FrontFrameTests
         Assert.Contains("客服电话： " + Db.Scalar("select CompanyPhone from wan_Company order by CompanyID limit 1"), b.Text);
         foreach (System.Data.DataRow r in Db.Table("select PayMentName, PayMentDetail from wan_PayMent where PayMentID in (1,2,3)").Rows)
             Assert.Contains(r["PayMentName"] + " ： " + r["PayMentDetail"], b.Text);
+        Db.Execute("update wan_PayMent set IsDisabled=0 where PayMentID=3"); // hidden in Admin/PayMentManage.aspx
+        try { Assert.DoesNotContain(Db.Scalar("select PayMentDetail from wan_PayMent where PayMentID=3").ToString(), b.Get("Default.aspx")); }
+        finally { Db.Execute("update wan_PayMent set IsDisabled=1 where PayMentID=3"); }
     }
 
     [Fact]
@@ -255,6 +262,8 @@ public class FrontFrameTests
             Assert.Contains(r["PayMentName"] + " " + r["PayMentDetail"], b.Text);
         foreach (var r in shown.Where(r => Convert.ToInt32(r["IsDisabled"]) != 1))
             Assert.DoesNotContain(r["PayMentDetail"].ToString(), b.Text);
+        foreach (var link in new[] { "Alipay", "NetPayWangYin", "bill" })
+            Assert.Contains("href=\"" + link + ".aspx\"", b.Html);
     }
 
     [Fact]

@@ -57,6 +57,7 @@ public class FrontListTests
         Assert.Contains(links[10], Grid(b, grid));
         Assert.DoesNotContain(links[0], Grid(b, grid));
         Assert.Contains("第1页", b.Text);
+        Assert.True(int.Parse(Regex.Match(b.Text, "共(\\d+)条").Groups[1].Value) >= links.Count, b.Text); // every row, not those of the page
         b.PostBack(C + "btnNext");
         Assert.Contains(links[0], Grid(b, grid));
         Assert.DoesNotContain(links[10], Grid(b, grid));
@@ -258,8 +259,9 @@ public class FrontListTests
         Assert.DoesNotContain("ID=" + hidden + "'", grid);
 
         for (int i = 0; i < 7; i++) Order(g, qq, 1, DateTime.Now);
-        b.Get("GameSearch.aspx");
+        Assert.Matches("GoToPage\"[^>]*disabled", b.Html); // one page so far
         b.Post(b.Name("txtQQ"), qq, b.Name("btnQQ"), "查询");
+        Assert.DoesNotMatch("GoToPage\"[^>]*disabled", b.Html);
         Assert.Equal("", b.Form()[b.Name("txtQQ")]);
         Assert.Contains("共11条记录", b.Text);
         Assert.Contains("ID=" + going + "'", Grid(b, "grdProgress"));
@@ -358,8 +360,13 @@ public class FrontListTests
         Assert.Equal(1, Id("select GameNum from wan_Game where GameID=@p0", g));
 
         b.Get("DLSearch.aspx");
+        Assert.Contains("src=\"images/search.png\"", b.Html);
+        using (var client = new System.Net.WebClient()) Assert.NotEmpty(client.DownloadData(new Uri(Browser.Root, "images/search.png")));
+        b.Post(b.Name("ddlGame"), g.ToString(), b.Name("ddlAddress"), "3", b.Name("btnSearch") + ".x", "3", b.Name("btnSearch") + ".y", "3");
+        Assert.Matches("GoToPage\"[^>]*disabled", b.Html); // none there: one page
         b.Post(b.Name("ddlGame"), g.ToString(), b.Name("ddlAddress"), "2", b.Name("btnSearch") + ".x", "3", b.Name("btnSearch") + ".y", "3");
         Assert.Contains("共11条记录", b.Text);
+        Assert.DoesNotMatch("GoToPage\"[^>]*disabled", b.Html);
         all = AllPages(b, "grvPractice");
         Assert.Contains("页次：2/2", b.Text);
         Assert.All(ids, id => Assert.Contains("DLPage.aspx?ID=" + id + "'", all));
@@ -420,6 +427,7 @@ public class FrontListTests
         var b = new Browser();
         b.Get("PracticeNotice.aspx?id=" + p + "&name=" + name);
         Assert.Contains(name + "公告", b.Text);
+        Assert.Contains("第1页,共11条/2页", b.Text);
         b.Get("PracticeNotice.aspx?id=x&name=" + name);
         Assert.Equal("", Grid(b, "grvNotice"));
     }

@@ -82,6 +82,7 @@ public class OrderTests
         Assert.Equal("31", b.Form()["txtPracticeID"]);
         Assert.Equal("星辰工作室", b.Form()["txtPracticeName"]);
         Assert.Matches("readonly[^>]*name=\"txtPracticeName\"", b.Html);
+        Assert.Contains("href=\"DOrder.aspx\"", b.Html);
         var qq = Db.Scalar("select CompanyQQ from wan_Company order by CompanyID limit 1").ToString();
         Assert.Contains("tencent://message/?uin=" + qq + "&", b.Html);
 
@@ -276,11 +277,31 @@ public class OrderTests
     }
 
     [Fact]
-    public void NetPayPageOpensWithTheOtherWaysToPay()
+    public void NetPaySendsTheBuyerToTheChinaBankGatewayWithTheRequestSignedByTheKeySetInTheBackOffice()
     {
-        var b = new Browser();
-        b.Get("NetPayWangYin.aspx");
-        Assert.Contains("网银在线充值", b.Text);
-        Assert.Contains("href=\"Alipay.aspx\"", b.Html);
+        var old = Db.Table("select OnlineIntro,OnlineKey from wan_OnlinePay where OnlinePayID=1").Rows[0];
+        try
+        {
+            var admin = new Browser().LoginAdmin();
+            admin.Get("Admin/OnLinePayManage.aspx");
+            admin.PostBack(admin.Target("网银在线", "lnkEdit"));
+            var key = Db.Unique("cbkey");
+            admin.Post("txtOnlineIntro", "22870807", "txtOnlineKey", key, "btnEdit", "修改");
+            foreach (var (oid, name, amount) in new[] { ("5678", "张三", "200.00"), ("91", Db.Unique("网银"), "35.5") })
+            {
+                var b = new Browser();
+                b.Get("PayMoney.aspx");
+                Assert.Contains("href=\"NetPayWangYin.aspx\"", b.Html);
+                b.Get("NetPayWangYin.aspx");
+                Assert.Contains("href=\"Alipay.aspx\"", b.Html);
+                b.Post(C + "PayID", oid, C + "PayName", name, C + "T_price", amount, C + "Button1", "去网银在线付款");
+                Assert.Contains("<form method=\"post\" action=\"https://pay3.chinabank.com.cn/PayGate\">", b.Html);
+                var f = b.Form();
+                Assert.Equal(new[] { "22870807", oid, amount, "CNY", name, new Uri(Browser.Root, "Receive.aspx").AbsoluteUri },
+                    new[] { f["v_mid"], f["v_oid"], f["v_amount"], f["v_moneytype"], f["v_ordername"], f["v_url"] });
+                Assert.Equal(Md5(amount + "CNY" + oid + "22870807" + f["v_url"] + key, "X2", Encoding.UTF8), f["v_md5info"]);
+            }
+        }
+        finally { Db.Execute("update wan_OnlinePay set OnlineIntro=@p0,OnlineKey=@p1 where OnlinePayID=1", old[0], old[1]); }
     }
 }

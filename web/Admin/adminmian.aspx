@@ -27,7 +27,7 @@
   <asp:LinkButton ID="LastPage" runat="server" OnClick="LastPage_Click">尾页</asp:LinkButton>
   <asp:Label ID="FenList" runat="server" />
   <asp:TextBox ID="FreePage" runat="server" Width="30" />
-  <asp:Button ID="GoToPage" runat="server" Text="GO" OnClick="GoToPage_Click" />
+  <asp:Button ID="GoToPage" runat="server" Text="GO" OnClick="GoToPage_Click" EnableViewState="false" />
 </div>
 </form>
 </body>

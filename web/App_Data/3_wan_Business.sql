@@ -102,12 +102,12 @@ BEGIN
   WHERE b.BusinessID = pBusinessID;
 END $$
 
--- One payment method (the home page shows methods 1, 2 and 3).
+-- One payment method, if it is shown (the home page shows methods 1, 2 and 3).
 DROP PROCEDURE IF EXISTS Pr_GetBankShow $$
 CREATE PROCEDURE Pr_GetBankShow(IN pPayMentID INT)
 BEGIN
   SELECT PayMentID, PayMentName, PayMentDetail, Url, IsDefault, IsDisabled
-  FROM wan_PayMent WHERE PayMentID = pPayMentID;
+  FROM wan_PayMent WHERE PayMentID = pPayMentID AND IsDisabled = 1;
 END $$
 
 DELIMITER ;

@@ -287,11 +287,10 @@ public class OrderTests
             admin.PostBack(admin.Target("网银在线", "lnkEdit"));
             var key = Db.Unique("cbkey");
             admin.Post("txtOnlineIntro", "22870807", "txtOnlineKey", key, "btnEdit", "修改");
+            Assert.Contains("href=\"NetPayWangYin.aspx\"", new Browser().Get("PayMoney.aspx"));
             foreach (var (oid, name, amount) in new[] { ("5678", "张三", "200.00"), ("91", Db.Unique("网银"), "35.5") })
             {
                 var b = new Browser();
-                b.Get("PayMoney.aspx");
-                Assert.Contains("href=\"NetPayWangYin.aspx\"", b.Html);
                 b.Get("NetPayWangYin.aspx");
                 Assert.Contains("href=\"Alipay.aspx\"", b.Html);
                 b.Post(C + "PayID", oid, C + "PayName", name, C + "T_price", amount, C + "Button1", "去网银在线付款");

@@ -92,6 +92,7 @@ public partial class DLSearch : System.Web.UI.Page
         ddlGame.DataValueField = "GameID";
         ddlGame.DataSource = dr;
         ddlGame.DataBind();
+        dr.Close();
     }
 
     // 绑定陪练列表
@@ -115,6 +116,7 @@ public partial class DLSearch : System.Web.UI.Page
         ddlAddress.DataValueField = "AddressID";
         ddlAddress.DataSource = dr;
         ddlAddress.DataBind();
+        dr.Close();
     }
 
     private void BinddlAddress()
@@ -123,6 +125,7 @@ public partial class DLSearch : System.Web.UI.Page
         SqlDataReader dr = join.GetAddress();
         dlAddress.DataSource = dr;
         dlAddress.DataBind();
+        dr.Close();
     }
 
     protected void btnSearch_Click(object sender, ImageClickEventArgs e)
@@ -167,9 +170,8 @@ public partial class DLSearch : System.Web.UI.Page
 
     private void BindPractice(int nGame)
     {
-        // The two tables are listed without a join condition, so every practice is paired with
-        // every active user. DISTINCT collapses the result back to one row per practice.
-        Session["str"] = "SELECT DISTINCT(PracticeID),PracticeName,PracticeSimple,PracticeQQ FROM wan_Practice,wan_Users WHERE PracticeID IN(SELECT PracticeID FROM wan_PGame WHERE GameID='" + nGame + "') AND wan_Users.State=1";
+        // Only practices whose own user is active (State=1) are listed.
+        Session["str"] = "SELECT DISTINCT(PracticeID),PracticeName,PracticeSimple,PracticeQQ FROM wan_Practice,wan_Users WHERE PracticeID IN(SELECT PracticeID FROM wan_PGame WHERE GameID='" + nGame + "') AND wan_Practice.UserID=wan_Users.UserID AND wan_Users.State=1";
         admin.GridView_BindPage(Session["str"].ToString(), grvPractice, false, FistPage, PrevPage, NextPage, LastPage, FreePage, GoToPage, SumPage, FenList);
         litAddress.Text = "所有地区";
         litCount.Text = grvPractice.Rows.Count.ToString();
@@ -210,8 +212,8 @@ public partial class DLSearch : System.Web.UI.Page
     private void BindPracticeByAddressID(int nAddressID)
     {
         // Filters on wan_PGame.AddressID rather than wan_Practice.AddressID as the search does. It
-        // uses the same unjoined two-table DISTINCT form as the game filter.
-        Session["str"] = "SELECT DISTINCT(PracticeID),PracticeName,PracticeSimple,PracticeQQ FROM wan_Practice,wan_Users WHERE PracticeID IN(SELECT PracticeID FROM wan_PGame WHERE AddressID='" + nAddressID + "') AND wan_Users.State=1";
+        // uses the same two-table DISTINCT form as the game filter.
+        Session["str"] = "SELECT DISTINCT(PracticeID),PracticeName,PracticeSimple,PracticeQQ FROM wan_Practice,wan_Users WHERE PracticeID IN(SELECT PracticeID FROM wan_PGame WHERE AddressID='" + nAddressID + "') AND wan_Practice.UserID=wan_Users.UserID AND wan_Users.State=1";
         admin.GridView_BindPage(Session["str"].ToString(), grvPractice, false, FistPage, PrevPage, NextPage, LastPage, FreePage, GoToPage, SumPage, FenList);
         litAddress.Text = HttpUtility.HtmlEncode(Request.QueryString["adname"].ToString());
         litCount.Text = grvPractice.Rows.Count.ToString();

@@ -87,6 +87,7 @@ public partial class GameSearch : System.Web.UI.Page
         ddlGame.DataValueField = "GameID";
         ddlGame.DataSource = dr;
         ddlGame.DataBind();
+        dr.Close();
         // Index 1 is the second item, so GetGame must return at least two games or this assignment
         // throws.
         ddlGame.SelectedIndex = 1;
@@ -130,9 +131,9 @@ public partial class GameSearch : System.Web.UI.Page
     {
         if (txtID.Text != "")
         {
-            // int.Parse throws on text that is not a whole number, since only emptiness is checked
-            // first.
-            Session["str"] = "SELECT wan_Business.BusinessID,wan_Business.GameID,wan_Business.DelayTime,wan_Business.GameStart,wan_Business.GameMessage,wan_Business.GameTask,wan_Business.State,wan_Game.GameName,wan_Business.PracticeName,wan_Business.ShengHe,wan_Business.CreateTime FROM wan_Business INNER JOIN wan_Game ON wan_Game.GameID=wan_Business.GameID WHERE wan_Business.BusinessID='" + int.Parse(txtID.Text.Trim()) + "'"+" AND wan_Business.ShengHe=1";
+            // Text that is not a whole number matches no order (BusinessID 0).
+            int nSearchID;
+            Session["str"] = "SELECT wan_Business.BusinessID,wan_Business.GameID,wan_Business.DelayTime,wan_Business.GameStart,wan_Business.GameMessage,wan_Business.GameTask,wan_Business.State,wan_Game.GameName,wan_Business.PracticeName,wan_Business.ShengHe,wan_Business.CreateTime FROM wan_Business INNER JOIN wan_Game ON wan_Game.GameID=wan_Business.GameID WHERE wan_Business.BusinessID='" + (int.TryParse(txtID.Text.Trim(), out nSearchID) ? nSearchID : 0) + "'"+" AND wan_Business.ShengHe=1";
             admin.GridView_BindPage(Session["str"].ToString(), grdProgress, false, FistPage, PrevPage, NextPage, LastPage, FreePage, GoToPage, SumPage, FenList);
             txtID.Text = "";
         }

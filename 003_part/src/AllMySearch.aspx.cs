@@ -25,7 +25,8 @@ public partial class AllMySearch : System.Web.UI.Page
     SqlConnection con = new SqlConnection(System.Configuration.ConfigurationManager.ConnectionStrings["SQLCONNECTIONSTRING"].ConnectionString);
     protected void Page_Load(object sender, EventArgs e)
     {
-        if (!Page.IsPostBack)
+        // 会话过期后Session["str"]已丢失，翻页前重新生成查询
+        if (!Page.IsPostBack || Session["str"] == null)
         {
             BindSearch();
         }

@@ -33,6 +33,7 @@ public partial class CustomCenter : System.Web.UI.Page
 
         this.dlCustom.DataSource = myReader;
         this.dlCustom.DataBind();
+        myReader.Close();
     }
     private void BindCompany()
     {

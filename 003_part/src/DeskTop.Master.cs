@@ -43,6 +43,7 @@ public partial class DeskTop : System.Web.UI.MasterPage
         System.Data.SqlClient.SqlDataReader dr = gm.GetNotice();
         dlNotice.DataSource = dr;
         dlNotice.DataBind();
+        dr.Close();
     }
     private void BinddlHelp()
     {
@@ -50,6 +51,7 @@ public partial class DeskTop : System.Web.UI.MasterPage
         System.Data.SqlClient.SqlDataReader dr = gm.GetHelpTop5();
         dlHelp.DataSource = dr;
         dlHelp.DataBind();
+        dr.Close();
     }
     protected string PartSubString(string s)
     {

@@ -17,7 +17,7 @@ public partial class Details : System.Web.UI.Page
             { 
                 return; 
             }
-            HttpCookie hide = Request.Cookies.Get("UserName");
+            string hide = UserSite.LoginName();
             if (hide != null)
             {
                 panLogin.Visible = true;
@@ -40,7 +40,7 @@ public partial class Details : System.Web.UI.Page
         System.Data.SqlClient.SqlDataReader dr = business.GetDetails(nBusinessID);
         if (dr.Read())
         {
-            labBusinessID1.Text = dr["BusinessID"].ToString();
+            labBusinessID1.Text = Server.HtmlEncode(dr["BusinessID"].ToString());
             int tianIndex = dr["GameTask"].ToString().IndexOf("天等级");
             int nDaysSum = int.Parse(dr["GameTask"].ToString().Substring(0, tianIndex));
             int nDelayDay = int.Parse(dr["DelayTime"].ToString());
@@ -74,18 +74,19 @@ public partial class Details : System.Web.UI.Page
                 labTime1.Text = "剩余" + ts.Days.ToString() + "天";
             }
 
-            labBGameID.Text = dr["BGameID"].ToString();
-            labGameName1.Text = dr["GameName"].ToString();
-            labGameMessage1.Text = dr["GameMessage"].ToString();
-            labPracticeName1.Text = dr["PracticeName"].ToString();
-            labGameTask1.Text = dr["GameTask"].ToString();
-            labQQ.Text = dr["QQ"].ToString();
-            labMobile.Text = dr["Mobile"].ToString();
-            labCard1.Text = dr["Card"].ToString();
-            labAgreemet1.Text = dr["Agreemet"].ToString();
-            labCreateTime1.Text = dr["CreateTime"].ToString();
-            labUserName1.Text = dr["UserName"].ToString();
+            labBGameID.Text = Server.HtmlEncode(dr["BGameID"].ToString());
+            labGameName1.Text = Server.HtmlEncode(dr["GameName"].ToString());
+            labGameMessage1.Text = Server.HtmlEncode(dr["GameMessage"].ToString());
+            labPracticeName1.Text = Server.HtmlEncode(dr["PracticeName"].ToString());
+            labGameTask1.Text = Server.HtmlEncode(dr["GameTask"].ToString());
+            labQQ.Text = Server.HtmlEncode(dr["QQ"].ToString());
+            labMobile.Text = Server.HtmlEncode(dr["Mobile"].ToString());
+            labCard1.Text = Server.HtmlEncode(dr["Card"].ToString());
+            labAgreemet1.Text = Server.HtmlEncode(dr["Agreemet"].ToString());
+            labCreateTime1.Text = Server.HtmlEncode(dr["CreateTime"].ToString());
+            labUserName1.Text = Server.HtmlEncode(dr["UserName"].ToString());
         }
+        dr.Close();
     }
     private void ShowUnLogin()
     {
@@ -93,7 +94,7 @@ public partial class Details : System.Web.UI.Page
         System.Data.SqlClient.SqlDataReader dr = business.GetDetails(nBusinessID);
         if (dr.Read())
         {
-            labBusinessID.Text = dr["BusinessID"].ToString();
+            labBusinessID.Text = Server.HtmlEncode(dr["BusinessID"].ToString());
             int tianIndex = dr["GameTask"].ToString().IndexOf("天等级");
             int nDaysSum = int.Parse(dr["GameTask"].ToString().Substring(0, tianIndex));
             int nDelayDay = int.Parse(dr["DelayTime"].ToString());
@@ -127,14 +128,15 @@ public partial class Details : System.Web.UI.Page
                 labTime.Text = "剩余" + ts.Days.ToString() + "天";
             }
 
-            labGameName.Text = dr["GameName"].ToString();
-            labGameMessage.Text = dr["GameMessage"].ToString();
-            labPracticeName.Text = dr["PracticeName"].ToString();
-            labGameTask.Text = dr["GameTask"].ToString();
-            labCard.Text = dr["Card"].ToString();
-            labAgreemet.Text = dr["Agreemet"].ToString();
-            labCreateTime.Text = dr["CreateTime"].ToString();
-            labUserName.Text = dr["UserName"].ToString();
+            labGameName.Text = Server.HtmlEncode(dr["GameName"].ToString());
+            labGameMessage.Text = Server.HtmlEncode(dr["GameMessage"].ToString());
+            labPracticeName.Text = Server.HtmlEncode(dr["PracticeName"].ToString());
+            labGameTask.Text = Server.HtmlEncode(dr["GameTask"].ToString());
+            labCard.Text = Server.HtmlEncode(dr["Card"].ToString());
+            labAgreemet.Text = Server.HtmlEncode(dr["Agreemet"].ToString());
+            labCreateTime.Text = Server.HtmlEncode(dr["CreateTime"].ToString());
+            labUserName.Text = Server.HtmlEncode(dr["UserName"].ToString());
         }
+        dr.Close();
     }
 }

@@ -75,6 +75,7 @@ public partial class Order : System.Web.UI.Page
         ddlGame.DataValueField = "GameID";
         ddlGame.DataSource = dr;
         ddlGame.DataBind();
+        dr.Close();
         ddlGame.SelectedIndex = 1;
     }
 
@@ -107,10 +108,11 @@ public partial class Order : System.Web.UI.Page
                 txtPay.Text = "";
                 txtAgreemet.Text = "";
                 rbtCard.SelectedIndex = -1;
-                Response.Redirect("~/Error/Msg.aspx?ErrorUrl=4");
+                Response.Redirect("~/Error/Msg.aspx?ErrorUrl=4", false);
             }
             catch (Exception)
             {
+                Response.Redirect("~/Error/Msg.aspx?ErrorUrl=5", false);
             }
         }
     }

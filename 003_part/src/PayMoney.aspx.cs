@@ -27,5 +27,6 @@ public partial class PayMoney : System.Web.UI.Page
         SqlDataReader myPayMoneyReader = myPayMoney.GetMoney();
         this.grvMoney.DataSource = myPayMoneyReader;
         this.grvMoney.DataBind();
+        myPayMoneyReader.Close();
     }
 }

@@ -62,6 +62,7 @@ public partial class Register : System.Web.UI.Page
         ddlBankName.DataTextField = "BankName";
         ddlBankName.DataSource = dr;
         ddlBankName.DataBind();
+        dr.Close();
     }
     private void BindAddress()
     {
@@ -71,6 +72,7 @@ public partial class Register : System.Web.UI.Page
         ddlAddressName.DataTextField = "AddressName";
         ddlAddressName.DataSource = dr;
         ddlAddressName.DataBind();
+        dr.Close();
     }
     protected void CvUserName_ServerValidate(object source, ServerValidateEventArgs args)
     {
@@ -116,9 +118,11 @@ public partial class Register : System.Web.UI.Page
                 }
                 else
                 {
+                    drID.Close();
                     user.DeleteUsers(nUserID);
                     return;
                 }
+                drID.Close();
                 try
                 {
                     user.AddUsers(nUserID, txtPracticeName.Text, int.Parse(ddlAddressName.SelectedValue), txtPracticeSimple.Text, txtPracticeIntro.Text, txtPracticeRealName.Text, txtPracticeCardID.Text, txtPracticeQQ.Text, txtPracticePhone.Text, txtPracticeMobile.Text, txtPracticeEmail.Text, int.Parse(ddlBankName.SelectedValue), txtPracticeBCardID.Text);
@@ -140,9 +144,10 @@ public partial class Register : System.Web.UI.Page
                         }
                         catch (Exception)
                         {
+                            Response.Redirect("~/Error/Msg.aspx?ErrorUrl=5", false);
                         }
                     }
-                    drID.Close();
+                    draddID.Close();
                 }
                 catch (Exception ex)
                 {
@@ -159,6 +164,7 @@ public partial class Register : System.Web.UI.Page
         cblGame.DataValueField = "GameID";
         cblGame.DataSource = dr;
         cblGame.DataBind();
+        dr.Close();
     }
     protected void ddlAddressName_SelectedIndexChanged(object sender, EventArgs e)
     {

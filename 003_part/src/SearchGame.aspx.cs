@@ -23,7 +23,7 @@ public partial class SearchGame : System.Web.UI.Page
 
         if (this.Page.IsPostBack == false)
         {
-            HttpCookie login = Request.Cookies.Get("UserName");
+            string login = UserSite.LoginName();
 
             if (login != null)
             {

@@ -9,8 +9,7 @@ public partial class UserLogin : System.Web.UI.UserControl
 {
     protected void Page_Load(object sender, EventArgs e)
     {
-        HttpCookie cookie = Request.Cookies.Get("UserName");
-        ShowUser(cookie == null ? "" : cookie.Value);
+        ShowUser(UserSite.LoginName() ?? "");
     }
     //接收并记录工作室登陆信息
     protected void btnLogin_Click(object sender, EventArgs e)
@@ -35,7 +34,7 @@ public partial class UserLogin : System.Web.UI.UserControl
             {
                 //记录登陆信息
                 objLogin.AddUsersInfo(int.Parse(UserID), Page.Request.UserHostAddress, int.Parse(count) + 1);
-                Response.Cookies.Add(new HttpCookie("UserName", UserName));
+                Response.Cookies.Add(UserSite.LoginCookie(UserName));
                 ShowUser(UserName);
             }
             else //登陆失败

@@ -90,6 +90,7 @@ public partial class _Default : System.Web.UI.Page,IRequiresSessionState
 
         this.dlNotice.DataSource = myReader;
         this.dlNotice.DataBind();
+        myReader.Close();
         
     }
 
@@ -102,6 +103,7 @@ public partial class _Default : System.Web.UI.Page,IRequiresSessionState
 
         this.dlHelp.DataSource = myReader;
         this.dlHelp.DataBind();
+        myReader.Close();
 
     }
 
@@ -113,6 +115,7 @@ public partial class _Default : System.Web.UI.Page,IRequiresSessionState
         SqlDataReader myReader = myLeaveWord.GetMoveMentTop5();
         dlDong.DataSource = myReader;
         dlDong.DataBind();
+        myReader.Close();
     }
 
     private void BinddlGame()
@@ -122,6 +125,7 @@ public partial class _Default : System.Web.UI.Page,IRequiresSessionState
 
         this.dlGame.DataSource = myReader;
         this.dlGame.DataBind();
+        myReader.Close();
     }
 
     private void GetCompanyPhone()
@@ -144,6 +148,7 @@ public partial class _Default : System.Web.UI.Page,IRequiresSessionState
 
         this.dlJoin.DataSource = myReader;
         this.dlJoin.DataBind();
+        myReader.Close();
     }
     private void BindMessageSearch()
     {
@@ -179,6 +184,7 @@ public partial class _Default : System.Web.UI.Page,IRequiresSessionState
         this.ddlGame.DataValueField = "GameID";
         this.ddlGame.DataSource = myReader;
         this.ddlGame.DataBind();
+        myReader.Close();
         this.ddlGame.Items.Insert(0, new ListItem("选择游戏类型", "0"));
     }
     /// 立即发布需求
@@ -269,6 +275,7 @@ public partial class _Default : System.Web.UI.Page,IRequiresSessionState
 
         dlQQ.DataSource = myReader;
         dlQQ.DataBind();
+        myReader.Close();
     }
 
     /// 鼠标移动事件

@@ -12,16 +12,15 @@ using System.Text;
 
 public partial class Admin_Login : System.Web.UI.Page
 {
-    private static string sValidator = ("");
     private static readonly RNGCryptoServiceProvider RandomProvider = new RNGCryptoServiceProvider();
     StringBuilder LetterList = new StringBuilder();
-    readonly string sValidatorImageUrl = "ValidateImage.aspx?Validator=";
+    readonly string sValidatorImageUrl = "ValidateImage.aspx";
     protected void Page_Load(object sender, EventArgs e)
     {
         if (!Page.IsPostBack)
         {
-            sValidator = CreateValidateString(6);
-            this.ValidateImage.ImageUrl = sValidatorImageUrl + sValidator;
+            Session["Validator"] = CreateValidateString(6);
+            this.ValidateImage.ImageUrl = sValidatorImageUrl;
         }
     }
     //接收并记录管理员登陆信息
@@ -44,8 +43,8 @@ public partial class Admin_Login : System.Web.UI.Page
                 RoleID = dr["RoleID"].ToString();
                 AdminName = dr["UserName"].ToString();
             }
-            //判断用户密码是否正常
-            if (UserID != null && UserID != "")
+            //判断用户密码和验证码是否正常
+            if (UserID != null && UserID != "" && string.Equals(Validator.Text.Trim(), Session["Validator"] as string, StringComparison.OrdinalIgnoreCase))
             {
                 Session["UserID"] = UserID;
                 Session["RoleID"] = RoleID;
@@ -58,14 +57,16 @@ public partial class Admin_Login : System.Web.UI.Page
                 string ipaddress = Page.Request.UserHostAddress;
                 //记录登陆信息
                 objLogin.AddAdminInfo(int.Parse(UserID.ToString()), ipaddress, num);
+                dr.Close();
                 //管理员登陆页面
                 Response.Redirect("Admin_Default.aspx");
             }
             else //登陆失败
             {
+                dr.Close();
+                Session["Validator"] = CreateValidateString(6);
+                this.ValidateImage.ImageUrl = sValidatorImageUrl;
                 Response.Redirect("~/Error/Msg.aspx?ErrorUrl=2");
-                sValidator = CreateValidateString(6);
-                this.ValidateImage.ImageUrl = sValidatorImageUrl + sValidator;
             }
             dr.Close();
         }

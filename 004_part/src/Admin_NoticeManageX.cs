@@ -10,7 +10,8 @@ using System.Web.UI.HtmlControls;
 
 public partial class Admin_NoticeManageX:System.Web.UI.Page {
     
-    private static int nNoticeID = -1;
+    // 正在编辑的记录ID，随页面的ViewState往返，每个管理员各自一份
+    private int nNoticeID { get { return ViewState["nNoticeID"] == null ? -1 : (int)ViewState["nNoticeID"]; } set { ViewState["nNoticeID"] = value; } }
     
     // -------------------------------------------------
     // Field Declarations:
@@ -230,9 +231,10 @@ public partial class Admin_NoticeManageX:System.Web.UI.Page {
 
     protected void btnGO_Click(object sender, EventArgs e)
     {
-        if (this.txtGoPage.Text.Trim() != "")
+        int nGoPage;
+        if (int.TryParse(this.txtGoPage.Text.Trim(), out nGoPage))
         {
-            int gopage = Int32.Parse(this.txtGoPage.Text.Trim()) - 1;
+            int gopage = nGoPage - 1;
             if (gopage >= 0 && gopage < grvNotice.PageCount)
             {
                 grvNotice.PageIndex = gopage;

@@ -9,7 +9,8 @@ using System.Web.UI.HtmlControls;
 
 public partial class Admin_OnLineManageX:System.Web.UI.Page {
     
-    private static int nCustomID = -1;
+    // 正在编辑的记录ID，随页面的ViewState往返，每个管理员各自一份
+    private int nCustomID { get { return ViewState["nCustomID"] == null ? -1 : (int)ViewState["nCustomID"]; } set { ViewState["nCustomID"] = value; } }
     
     // -------------------------------------------------
     // Field Declarations:

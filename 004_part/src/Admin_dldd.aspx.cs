@@ -286,15 +286,17 @@ public partial class Admin_dldd : System.Web.UI.Page
         string Jine = Admin_SQL.FiltChar(JinE.Text.Trim().ToString()).Replace("'", "''");
         string RiQiQi = Admin_SQL.FiltChar(RiQi.Text.Trim().ToString()).Replace("'", "''");
 
-        str = "update wan_Business set JieSuan=1 where BusinessID=" + DDID.ToString();
-        Admin_SQL.SQL_Execute(str);
-
+        //先记汇款，记成功后才把订单设置为已结算
         str = "select PracticeName from wan_Business where BusinessID=" + DDID.ToString();
         SqlDataReader dr = mm.Data_Reader(str);
         if (dr.Read())
             str = "insert wan_Pay (BusinessID,BankID,PayName,Money,PayToName,PayTime) values ('" + DDID.ToString() + "','" + BankID.Replace("'", "''") + "','" + Admin_SQL.GetName(Session["UserID"].ToString()) + "','" + Jine.ToString() + "','" + dr[0].ToString().Replace("'", "''") + "','" + RiQiQi.ToString() + "')";
         dr.Close();
+        mm.Data_Close();
 
+        Admin_SQL.SQL_Execute(str);
+
+        str = "update wan_Business set JieSuan=1 where BusinessID=" + DDID.ToString();
         Admin_SQL.SQL_Execute(str);
         Admin_SQL.GridView_BindPage(Session["str"].ToString(), GridView1, false, FistPage, PrevPage, NextPage, LastPage, FreePage, GoToPage, SumPage, FenList);
         GridViewPiLiang();

@@ -10,7 +10,8 @@ using System.Data.SqlClient;
 
 public partial class Admin_hydt : System.Web.UI.Page
 {
-    private static int nMoveMentID = -1;
+    // 正在编辑的记录ID，随页面的ViewState往返，每个管理员各自一份
+    private int nMoveMentID { get { return ViewState["nMoveMentID"] == null ? -1 : (int)ViewState["nMoveMentID"]; } set { ViewState["nMoveMentID"] = value; } }
     protected void Page_Load(object sender, EventArgs e)
     {
         UserSite UserSite_ID = new UserSite();
@@ -126,9 +127,10 @@ public partial class Admin_hydt : System.Web.UI.Page
     }
     protected void btnGO_Click(object sender, EventArgs e)
     {
-        if (txtGoPage.Text.Trim() != "")
+        int nGoPage;
+        if (int.TryParse(txtGoPage.Text.Trim(), out nGoPage))
         {
-            int nPage = int.Parse(txtGoPage.Text.Trim()) - 1;
+            int nPage = nGoPage - 1;
             if (nPage >= 0 && nPage < grvMoveMent.PageCount)
             {
                 grvMoveMent.PageIndex = nPage;

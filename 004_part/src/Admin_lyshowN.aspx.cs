@@ -26,6 +26,7 @@ public partial class Admin_lyshowN : System.Web.UI.Page
             string str = "select * from wan_LeaveWord where LeaveID=" + Request.QueryString["LeaveID"].ToString();
             Repeater1.DataSource = cls.Data_Reader(str);
             Repeater1.DataBind();
+            cls.Data_Close();
         }
     }
     protected void Repeater1_ItemDataBound(object sender, RepeaterItemEventArgs e)
@@ -47,13 +48,14 @@ public partial class Admin_lyshowN : System.Web.UI.Page
                 SqlDataReader flss = cls.Data_Reader(fls);
                 if (flss.Read())
                 {
-                    ToUserID.Text = "<a href='../DLPage.aspx?ID=" + flss[0].ToString() + "' target='_blank'>" + flss[1].ToString() + "</a>";
+                    ToUserID.Text = "<a href='../DLPage.aspx?ID=" + flss[0].ToString() + "' target='_blank'>" + HttpUtility.HtmlEncode(flss[1].ToString()) + "</a>";
                 }
                 else
                 {
                     ToUserID.Text = fl.GetName(myDataReader["UserID"].ToString().Trim());
                 }
                 flss.Close();
+                cls.Data_Close();
 
                 WhoLog.Text = "网站客服";
             }

@@ -10,7 +10,8 @@ using System.Web.UI.HtmlControls;
 
 public partial class Admin_ml : System.Web.UI.Page
 {
-    private static int nGameID = -1;
+    // 正在编辑的记录ID，随页面的ViewState往返，每个管理员各自一份
+    private int nGameID { get { return ViewState["nGameID"] == null ? -1 : (int)ViewState["nGameID"]; } set { ViewState["nGameID"] = value; } }
 
     protected void Page_Load(object sender, EventArgs e)
     {
@@ -199,9 +200,10 @@ public partial class Admin_ml : System.Web.UI.Page
 
     protected void btnGO_Click(object sender, EventArgs e)
     {
-        if (txtGoPage.Text.Trim() != "")
+        int GoPage;
+        if (int.TryParse(txtGoPage.Text.Trim(), out GoPage))
         {
-            int GoIndex = int.Parse(txtGoPage.Text.Trim()) - 1;
+            int GoIndex = GoPage - 1;
             if (GoIndex >= 0 && GoIndex < grvGame.PageCount)
             {
                 grvGame.PageIndex = GoIndex;

@@ -61,6 +61,7 @@ public partial class Admin_wanPay:System.Web.UI.Page {
         ddlBank.DataValueField = "BankID";
         ddlBank.DataSource = sdrBank;
         ddlBank.DataBind();
+        sdrBank.Close();
         txtPayTime.Text = System.DateTime.Now.ToString("yyyy-MM-dd");
     }
     
@@ -283,21 +284,21 @@ public partial class Admin_wanPay:System.Web.UI.Page {
         SqlDataReader sdrOrder = wan_Business1.GetBusinessByBusinessID(nBusinessID);
         if(sdrOrder.Read())
         {
-            labGameName.Text = sdrOrder["GameName"].ToString();
-            labGameMessage.Text = sdrOrder["GameMessage"].ToString();
-            labBGameID.Text = sdrOrder["BGameID"].ToString();
-            labGameTask.Text = sdrOrder["GameTask"].ToString();
-            labDelayTime.Text = sdrOrder["DelayTime"].ToString();
-            labGameStart.Text = sdrOrder["GameStart"].ToString();
-            labModeTime.Text = sdrOrder["ModeTime"].ToString();
-            labQQ.Text = sdrOrder["QQ"].ToString();
-            labPhone.Text = sdrOrder["Phone"].ToString();
-            labMobile.Text = sdrOrder["Mobile"].ToString();
-            labPracticeName.Text = sdrOrder["PracticeName"].ToString();
-            labPracticeID.Text = sdrOrder["PracticeID"].ToString();
-            labPay.Text = sdrOrder["Pay"].ToString();
-            labCard.Text = sdrOrder["Card"].ToString();
-            labAgreemet.Text = sdrOrder["Agreemet"].ToString();
+            labGameName.Text = Server.HtmlEncode(sdrOrder["GameName"].ToString());
+            labGameMessage.Text = Server.HtmlEncode(sdrOrder["GameMessage"].ToString());
+            labBGameID.Text = Server.HtmlEncode(sdrOrder["BGameID"].ToString());
+            labGameTask.Text = Server.HtmlEncode(sdrOrder["GameTask"].ToString());
+            labDelayTime.Text = Server.HtmlEncode(sdrOrder["DelayTime"].ToString());
+            labGameStart.Text = Server.HtmlEncode(sdrOrder["GameStart"].ToString());
+            labModeTime.Text = Server.HtmlEncode(sdrOrder["ModeTime"].ToString());
+            labQQ.Text = Server.HtmlEncode(sdrOrder["QQ"].ToString());
+            labPhone.Text = Server.HtmlEncode(sdrOrder["Phone"].ToString());
+            labMobile.Text = Server.HtmlEncode(sdrOrder["Mobile"].ToString());
+            labPracticeName.Text = Server.HtmlEncode(sdrOrder["PracticeName"].ToString());
+            labPracticeID.Text = Server.HtmlEncode(sdrOrder["PracticeID"].ToString());
+            labPay.Text = Server.HtmlEncode(sdrOrder["Pay"].ToString());
+            labCard.Text = Server.HtmlEncode(sdrOrder["Card"].ToString());
+            labAgreemet.Text = Server.HtmlEncode(sdrOrder["Agreemet"].ToString());
         }
         sdrOrder.Close();
     }
@@ -307,7 +308,8 @@ public partial class Admin_wanPay:System.Web.UI.Page {
         if (txtBusinessID.Text.ToString() != "")
         {
             string BusinessID = Admin_SQL.FiltChar(txtBusinessID.Text.ToString());
-            Session["str"] = "SELECT wan_Pay.BusinessID,wan_Pay.BankID,wan_Pay.State,wan_Pay.PayID,wan_Pay.PayTime,wan_Pay.PayName,wan_Pay.Money,wan_Pay.State,wan_Bank.BankName,wan_Admin.UserName FROM wan_Pay,wan_Admin,wan_Bank,wan_Business WHERE wan_Pay.BankID=wan_Bank.BankID AND wan_Business.UserID=wan_Admin.UserID AND wan_Business.BusinessID=wan_Pay.BusinessID AND wan_Business.BusinessID=" + int.Parse(BusinessID.ToString()) + "";
+            int nSearchID; //不是数字的订单号查不到订单
+            Session["str"] = "SELECT wan_Pay.BusinessID,wan_Pay.BankID,wan_Pay.State,wan_Pay.PayID,wan_Pay.PayTime,wan_Pay.PayName,wan_Pay.Money,wan_Pay.State,wan_Bank.BankName,wan_Admin.UserName FROM wan_Pay,wan_Admin,wan_Bank,wan_Business WHERE wan_Pay.BankID=wan_Bank.BankID AND wan_Business.UserID=wan_Admin.UserID AND wan_Business.BusinessID=wan_Pay.BusinessID AND wan_Business.BusinessID=" + (int.TryParse(BusinessID.Trim(), out nSearchID) ? nSearchID : 0) + "";
             Admin_SQL.GridView_BindPage(Session["str"].ToString(), grvOrder, false, FistPage, PrevPage, NextPage, LastPage, FreePage, GoToPage, SumPage, FenList);
 
         }
@@ -357,7 +359,7 @@ public partial class Admin_wanPay:System.Web.UI.Page {
     {
         if (txtBusiness.Text != "" && txtPayName.Text != "" && txtMoney.Text != "" && txtPayTime.Text != "")
         {
-            int nBankID = ddlBank.SelectedIndex + 1;
+            int nBankID = int.Parse(ddlBank.SelectedValue);
             int nBusinessID=int.Parse(txtBusiness.Text.ToString());
             string strPayName=txtPayName.Text.ToString().Replace("'", "''");
             string txtmonyStr=txtMoney.Text.ToString().Replace("'", "''");
@@ -365,7 +367,7 @@ public partial class Admin_wanPay:System.Web.UI.Page {
             
             string strInertBank = "INSERT wan_Pay (BusinessID,BankID,PayName,Money,PayTime) VALUES ('" + nBusinessID + "','" + nBankID + "','" + strPayName + "','" + txtmonyStr + "','" + dtPayTime + "')";
             Admin_SQL.SQL_Execute(strInertBank);
-            Session["str"] = "SELECT wan_Business.BusinessID,wan_Pay.PayTime,wan_Pay.State,wan_Pay.PayID,wan_Pay.BankID,wan_Pay.Online,wan_Bank.BankName,wan_Pay.PayName,wan_Pay.Money,wan_Users.UserName FROM wan_Business,wan_Bank,wan_Pay,wan_Users WHERE wan_Business.BusinessID=wan_Pay.BusinessID AND wan_Pay.PayToName=0 AND wan_Bank.BankID IN(SELECT BankID FROM wan_Pay) AND wan_Users.UserID=wan_Business.UserID";
+            Session["str"] = "SELECT wan_Pay.BusinessID,wan_Pay.State,wan_Pay.BankID,wan_Pay.PayID,wan_Pay.PayTime,wan_Pay.PayName,wan_Pay.Money,wan_Pay.State,wan_Bank.BankName,wan_Admin.UserName FROM wan_Pay,wan_Admin,wan_Bank,wan_Business WHERE wan_Pay.BankID=wan_Bank.BankID AND wan_Business.UserID=wan_Admin.UserID AND wan_Business.BusinessID=wan_Pay.BusinessID";
             Admin_SQL.GridView_BindPage(Session["str"].ToString(), grvOrder, false, FistPage, PrevPage, NextPage, LastPage, FreePage, GoToPage, SumPage, FenList);
             txtPayName.Text = "";
             txtMoney.Text = "";

@@ -83,7 +83,7 @@ public class Admin_AddGuang : Page, IRequiresSessionState {
                 break;
             }
         }
-        if (!isAllowed) {
+        if (!isAllowed || Array.IndexOf(new[] { ".jpg", ".jpeg" }, Path.GetExtension(UpPhoto1.PostedFile.FileName).ToLower()) < 0) {
             Response.Write("<script>alert('上传图片的格式必须为.jpg格式');</script>");
             return;
         }
@@ -135,7 +135,7 @@ public class Admin_AddGuang : Page, IRequiresSessionState {
                 break;
             }
         }
-        if (!isAllowed) {
+        if (!isAllowed || Array.IndexOf(new[] { ".jpg", ".jpeg" }, Path.GetExtension(UpPhoto2.PostedFile.FileName).ToLower()) < 0) {
             Response.Write("<script>alert('上传图片的格式必须为.jpg格式');</script>");
             return;
         }
@@ -182,7 +182,7 @@ public class Admin_AddGuang : Page, IRequiresSessionState {
                     break;
                 }
             }
-            if (!isAllowed) {
+            if (!isAllowed || Array.IndexOf(new[] { ".jpg", ".jpeg", ".gif", ".bmp", ".png", ".swf" }, Path.GetExtension(UpPhoto3.PostedFile.FileName).ToLower()) < 0) {
                 Response.Write("<script>alert('上传图片的格式必须为.jpg格式');</script>");
                 return;
             }

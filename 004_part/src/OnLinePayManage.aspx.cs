@@ -9,7 +9,8 @@ using System.Data.SqlClient;
 
 public partial class Admin_OnLinePayManage : System.Web.UI.Page
 {
-    private static int nOnlinePayID = -1;
+    // 正在编辑的记录ID，随页面的ViewState往返，每个管理员各自一份
+    private int nOnlinePayID { get { return ViewState["nOnlinePayID"] == null ? -1 : (int)ViewState["nOnlinePayID"]; } set { ViewState["nOnlinePayID"] = value; } }
 
     /// <summary>
     /// /PageLoad

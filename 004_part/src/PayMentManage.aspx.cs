@@ -10,7 +10,8 @@ using System.IO;
 
 public partial class Admin_PayMentManage : System.Web.UI.Page
 {
-    private static int nPayMent = -1;
+    // 正在编辑的记录ID，随页面的ViewState往返，每个管理员各自一份
+    private int nPayMent { get { return ViewState["nPayMent"] == null ? -1 : (int)ViewState["nPayMent"]; } set { ViewState["nPayMent"] = value; } }
 
     #region 页面加载
     protected void Page_Load(object sender, EventArgs e)
@@ -42,6 +43,7 @@ public partial class Admin_PayMentManage : System.Web.UI.Page
         SqlDataReader sdr = item.GetPayMent();
         grvPayMent.DataSource = sdr;
         grvPayMent.DataBind();
+        sdr.Close();
         //end绑定带练吧列表
 
     }
@@ -167,6 +169,7 @@ public partial class Admin_PayMentManage : System.Web.UI.Page
                     BindPayMent();
                 }
             }
+            sdr.Close();
 
         }
         //设置点击后的删除
@@ -186,6 +189,7 @@ public partial class Admin_PayMentManage : System.Web.UI.Page
                     BindPayMent();
                 }
             }
+            sdr.Close();
         }
 
     }

@@ -11,10 +11,9 @@ using System.Data.SqlClient;
 public partial class Admin_cjwt : System.Web.UI.Page
 {
     /// <summary>
-    /// Static, so this id is shared by every request and every admin using the page until the next
-    /// edit selection overwrites it.
+    /// 正在编辑的记录ID，随页面的ViewState往返，每个管理员各自一份
     /// </summary>
-    static int nHelpID = -1;
+    private int nHelpID { get { return ViewState["nHelpID"] == null ? -1 : (int)ViewState["nHelpID"]; } set { ViewState["nHelpID"] = value; } }
     protected void Page_Load(object sender, EventArgs e)
     {
         UserSite us = new UserSite();
@@ -144,8 +143,7 @@ public partial class Admin_cjwt : System.Web.UI.Page
         wan_Help help = new wan_Help();
         try
         {
-            // The title and body go to the entry whose id was last stored in nHelpID by any
-            // request.
+            // The title and body go to the entry this page last loaded for editing.
             help.UpdateHelp(nHelpID, txtHelpTitle.Text, editHelpBody.Text);
             BindHelp();
             txtHelpTitle.Text = "";

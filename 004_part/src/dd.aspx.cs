@@ -53,21 +53,21 @@ public partial class Admin_dd : System.Web.UI.Page
         SqlDataReader DataReader = Order.GetBusinessByBusinessID(nBusinessID);       //Selete对应Order信息
         if (DataReader.Read())
         {
-            labGameName.Text = DataReader["GameName"].ToString();           //游戏名称
-            labGameMessage.Text = DataReader["GameMessage"].ToString();     //游戏描述
-            labBGameID.Text = DataReader["BGameID"].ToString();             //游戏账号
-            labGameTask.Text = DataReader["GameTask"].ToString();           //游戏任务
-            labDelayTime.Text = DataReader["DelayTime"].ToString();         //延时时间
-            labGameStart.Text = DataReader["GameStart"].ToString();         //游戏开始时间
-            labModeTime.Text = DataReader["ModeTime"].ToString();
-            labQQ.Text = DataReader["QQ"].ToString();                       //QQ
-            labPhone.Text = DataReader["Phone"].ToString();                 //电话
-            labMobile.Text = DataReader["Mobile"].ToString();               //手机
-            labPracticeName.Text = DataReader["PracticeName"].ToString();   //代练号
-            labPracticeID.Text = DataReader["PracticeID"].ToString();
-            labPay.Text = DataReader["Pay"].ToString();                     //赏金
-            labCard.Text = DataReader["Card"].ToString();                  //点卡
-            labAgreemet.Text = DataReader["Agreemet"].ToString();
+            labGameName.Text = Server.HtmlEncode(DataReader["GameName"].ToString());           //游戏名称
+            labGameMessage.Text = Server.HtmlEncode(DataReader["GameMessage"].ToString());     //游戏描述
+            labBGameID.Text = Server.HtmlEncode(DataReader["BGameID"].ToString());             //游戏账号
+            labGameTask.Text = Server.HtmlEncode(DataReader["GameTask"].ToString());           //游戏任务
+            labDelayTime.Text = Server.HtmlEncode(DataReader["DelayTime"].ToString());         //延时时间
+            labGameStart.Text = Server.HtmlEncode(DataReader["GameStart"].ToString());         //游戏开始时间
+            labModeTime.Text = Server.HtmlEncode(DataReader["ModeTime"].ToString());
+            labQQ.Text = Server.HtmlEncode(DataReader["QQ"].ToString());                       //QQ
+            labPhone.Text = Server.HtmlEncode(DataReader["Phone"].ToString());                 //电话
+            labMobile.Text = Server.HtmlEncode(DataReader["Mobile"].ToString());               //手机
+            labPracticeName.Text = Server.HtmlEncode(DataReader["PracticeName"].ToString());   //代练号
+            labPracticeID.Text = Server.HtmlEncode(DataReader["PracticeID"].ToString());
+            labPay.Text = Server.HtmlEncode(DataReader["Pay"].ToString());                     //赏金
+            labCard.Text = Server.HtmlEncode(DataReader["Card"].ToString());                  //点卡
+            labAgreemet.Text = Server.HtmlEncode(DataReader["Agreemet"].ToString());
         }
         DataReader.Close();                                                           //关闭Reader
     }
@@ -187,7 +187,8 @@ public partial class Admin_dd : System.Web.UI.Page
     {
         if (txtBusinessID.Text != "")
         {
-            Session["str"] = "SELECT wan_Business.BusinessID,wan_Business.GameID,wan_Business.GameMessage,wan_Business.GameTask,wan_Business.State,wan_Game.GameName,wan_Business.PracticeName,wan_Business.ShengHe,wan_Business.CreateTime FROM wan_Business INNER JOIN wan_Game ON wan_Game.GameID=wan_Business.GameID WHERE wan_Business.BusinessID='" + Convert.ToInt32(txtBusinessID.Text.ToString()) + "'";      //数据库交互语句
+            int nSearchID; //不是数字的订单号查不到订单
+            Session["str"] = "SELECT wan_Business.BusinessID,wan_Business.GameID,wan_Business.GameMessage,wan_Business.GameTask,wan_Business.State,wan_Game.GameName,wan_Business.PracticeName,wan_Business.ShengHe,wan_Business.CreateTime FROM wan_Business INNER JOIN wan_Game ON wan_Game.GameID=wan_Business.GameID WHERE wan_Business.BusinessID='" + (int.TryParse(txtBusinessID.Text.Trim(), out nSearchID) ? nSearchID : 0) + "'";      //数据库交互语句
             Admin_SQL.GridView_BindPage(Session["str"].ToString(), grvOrder, false, FistPage, PrevPage, NextPage, LastPage, FreePage, GoToPage, SumPage, FenList);
         }
         txtBusinessID.Text = "";

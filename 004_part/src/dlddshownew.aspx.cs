@@ -27,6 +27,7 @@ public partial class Admin_dlddshowN : System.Web.UI.Page
                     AdminSite Admin = new AdminSite();                                      //实例Admin操作类
                     Repeater1.DataSource = Admin.Data_Reader(str);                          //Repeater绑定数据源
                     Repeater1.DataBind();                               //Repeater绑定开始
+                    Admin.Data_Close();
                 }
             }
         }

@@ -70,13 +70,14 @@ public partial class Admin_ly : System.Web.UI.Page
                 SqlDataReader sdr = adm.Data_Reader(str);
                 if (sdr.Read())
                 {
-                    lToWho.Text = "<a href='../DLPage.aspx?ID=" + sdr[0].ToString() + "' target='_blank'>" + sdr[1].ToString() + "</a>";
+                    lToWho.Text = "<a href='../DLPage.aspx?ID=" + sdr[0].ToString() + "' target='_blank'>" + HttpUtility.HtmlEncode(sdr[1].ToString()) + "</a>";
                 }
                 else
                 {
                     lToWho.Text = new AdminSite().GetName(provider["UserID"].ToString().Trim());
                 }
                 sdr.Close();
+                adm.Data_Close();
                 lWhoTo.Text = "网站客服";
             }
             else if (int.Parse(provider["ToWho"].ToString().Trim()) == 1)

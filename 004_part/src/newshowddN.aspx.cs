@@ -246,11 +246,7 @@ public partial class Admin_newshowddN : System.Web.UI.Page
         int ddid = 0;
         int.TryParse(DDD, out ddid);
 
-        //将订单的接算状态设置为已接算
-        str = "update wan_Business set JieSuan=1 where BusinessID=" + ddid.ToString();
-        Admin_SQL.SQL_Execute(str);
-
-        //结算
+        //结算：先记汇款，记成功后才把订单设置为已结算
         str = "select PracticeName from wan_Business where BusinessID=" + ddid.ToString();
         SqlDataReader dr1 = AdminSql.Data_Reader(str);
         if (dr1.Read())
@@ -258,6 +254,11 @@ public partial class Admin_newshowddN : System.Web.UI.Page
             str = "insert wan_Pay (BusinessID,BankID,PayName,Money,PayToName,PayTime) values ('" + ddid.ToString() + "','" + fangshi.ToString() + "','" + Admin_SQL.GetName(Session["UserID"].ToString()).Replace("'", "''") + "','" + jine.ToString() + "','" + dr1[0].ToString().Replace("'", "''") + "','" + shijian.ToString() + "')";
         }
         dr1.Close();
+        AdminSql.Data_Close();
+        Admin_SQL.SQL_Execute(str);
+
+        //将订单的接算状态设置为已接算
+        str = "update wan_Business set JieSuan=1 where BusinessID=" + ddid.ToString();
         Admin_SQL.SQL_Execute(str);
 
         Admin_SQL.GridView_BindPage(Session["str"].ToString(), GridView1, false, FistPage, PrevPage, NextPage, LastPage, FreePage, GoToPage, SumPage, FenList);

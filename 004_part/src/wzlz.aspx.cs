@@ -10,7 +10,8 @@ using System.Data.SqlClient;
 
 public partial class Admin_wzlz : System.Web.UI.Page
 {
-    private static int nLeaveID = -1;
+    // 正在编辑的记录ID，随页面的ViewState往返，每个管理员各自一份
+    private int nLeaveID { get { return ViewState["nLeaveID"] == null ? -1 : (int)ViewState["nLeaveID"]; } set { ViewState["nLeaveID"] = value; } }
 
     /// <summary>
     /// PageLoad
@@ -187,9 +188,10 @@ public partial class Admin_wzlz : System.Web.UI.Page
     }
     protected void btnGO_Click(object sender, EventArgs e)
     {
-        if (txtGoPage.Text.Trim() != "")
+        int InputPage;
+        if (int.TryParse(txtGoPage.Text.Trim(), out InputPage))
         {
-            int InputPageIndex = int.Parse(txtGoPage.Text.Trim()) - 1;
+            int InputPageIndex = InputPage - 1;
             if (InputPageIndex >= 0 && InputPageIndex < grvLeaveword.PageCount)
             {
                 grvLeaveword.PageIndex = InputPageIndex;

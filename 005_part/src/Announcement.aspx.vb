@@ -129,6 +129,7 @@ Partial Class User_Announcement
             End If
             GridViewData(Session("CommandText").ToString)
         ElseIf (e.CommandName = "S_Edit") Then
+            Emlconn.Close()
             Response.Redirect("AnnouncementAdd.aspx?id=" & e.CommandArgument.ToString())
         End If
     End Sub

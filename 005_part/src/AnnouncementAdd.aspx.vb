@@ -63,10 +63,11 @@ Partial Class User_AnnouncementAdd
 
             Dim sqltext, stype As String
             If gonggao.Text = "修改公告" Then
-                sqltext = "update wan_PrNotice set NoticeTitle=@NoticeTitle,NoticeBody=@NoticeBody where NoticeID=@NoticeID"
+                sqltext = "update wan_PrNotice set NoticeTitle=@NoticeTitle,NoticeBody=@NoticeBody where NoticeID=@NoticeID and UserID=@UserID"
                 cmd.Parameters.AddWithValue("@NoticeTitle", Char_b)
                 cmd.Parameters.AddWithValue("@NoticeBody", Char_a)
                 cmd.Parameters.AddWithValue("@NoticeID", Request.QueryString("id").ToString)
+                cmd.Parameters.AddWithValue("@UserID", idd)
                 stype = "UserErr.aspx?id=9"
             ElseIf gonggao.Text = "发布公告" Then
                 sqltext = "insert wan_PrNotice (NoticeTitle,NoticeBody,UserID) values (@NoticeTitle,@NoticeBody,@UserID)"

@@ -136,10 +136,12 @@ Partial Public Class User_UserBills
         Dim b() As String
         Dim a As Integer
         b = Split(c, ",")
+        cardid2 = CardID.Text.Trim
+        bankid2 = DropDownList1.SelectedValue
         For a = LBound(b) To UBound(b)
 
-            cardid2 = Replace(CardID.Text.Trim, b(a), "")
-            bankid2 = Replace(DropDownList1.SelectedIndex.ToString, b(a), "")
+            cardid2 = Replace(cardid2, b(a), "")
+            bankid2 = Replace(bankid2, b(a), "")
 
         Next
 
@@ -149,9 +151,8 @@ Partial Public Class User_UserBills
         Dim mand As New SqlCommand
         mand.Connection = DataConn
         mand.CommandText = "update wan_Practice set BankID=@bank,PracticeBCardID=@card where UserID=(select UserID from wan_Users where UserName=@user)"
-        ' The stored BankID is the list position plus one, so the third item saves 3. This holds
-        ' only while banks load in BankID order starting at 1.
-        mand.Parameters.AddWithValue("@bank", CStr(CType(bankid2, Integer) + 1))
+        ' The stored BankID is the chosen item's value, the bank's own BankID.
+        mand.Parameters.AddWithValue("@bank", bankid2)
         mand.Parameters.AddWithValue("@card", cardid2)
         mand.Parameters.AddWithValue("@user", User_Cookie.GetUser.Trim)
 

@@ -66,18 +66,24 @@ Partial Public Class User_UserEdit
         Dim i As Integer
         Dim ERRSTR1, UserPws, UserOldPws, Practice_ID, Practice_Tel, Practice_Simple, Practice_Adress, Practice_Qq, Practice_Mobile, Practice_Intro, Practice_Email, Practice_Url As String
         ' Replace gives Nothing for an empty field: & "" keeps it "" for the NOT NULL profile columns.
+        ' Each pass filters the result of the one before, so every character in Str is removed. The
+        ' passwords (hashed, and typed unfiltered at login) and the intro (the rich-text editor's HTML)
+        ' keep their angle brackets and lose only the quote, as before.
+        Practice_ID = userid.Text.Trim : Practice_Adress = szqy.SelectedValue.Trim
+        Practice_Simple = dlbjs.Text.Trim : Practice_Qq = oicq.Text.Trim : Practice_Tel = dianhua.Text.Trim
+        Practice_Mobile = shouji.Text.Trim : Practice_Email = youjian.Text.Trim : Practice_Url = uptu.Text.Trim
         For i = LBound(Arr) To UBound(Arr)
             UserPws = Replace(xmm.Text.Trim, Arr(i), "")
             UserOldPws = Replace(jiumm.Text.Trim, Arr(i), "")
-            Practice_ID = Replace(userid.Text.Trim, Arr(i), "")
-            Practice_Adress = Replace(szqy.SelectedValue.Trim, Arr(i), "")
-            Practice_Simple = Replace(dlbjs.Text.Trim, Arr(i), "") & ""
+            Practice_ID = Replace(Practice_ID, Arr(i), "")
+            Practice_Adress = Replace(Practice_Adress, Arr(i), "")
+            Practice_Simple = Replace(Practice_Simple, Arr(i), "") & ""
             Practice_Intro = Replace(xijs.Text.Trim, Arr(i), "") & ""
-            Practice_Qq = Replace(oicq.Text.Trim, Arr(i), "") & ""
-            Practice_Tel = Replace(dianhua.Text.Trim, Arr(i), "") & ""
-            Practice_Mobile = Replace(shouji.Text.Trim, Arr(i), "") & ""
-            Practice_Email = Replace(youjian.Text.Trim, Arr(i), "") & ""
-            Practice_Url = Replace(uptu.Text.Trim, Arr(i), "") & ""
+            Practice_Qq = Replace(Practice_Qq, Arr(i), "") & ""
+            Practice_Tel = Replace(Practice_Tel, Arr(i), "") & ""
+            Practice_Mobile = Replace(Practice_Mobile, Arr(i), "") & ""
+            Practice_Email = Replace(Practice_Email, Arr(i), "") & ""
+            Practice_Url = Replace(Practice_Url, Arr(i), "") & ""
         Next
 
         If InStr(Practice_Url, ":\") <= 0 OrElse userup.PostedFile.FileName = "" Then
@@ -91,6 +97,8 @@ Partial Public Class User_UserEdit
                     Exit For
                 End If
             Next
+            ' The saved file keeps the client's extension, so only image extensions are taken.
+            If Array.IndexOf(New String() {".jpg", ".jpeg", ".gif", ".bmp", ".png"}, LCase(Path.GetExtension(userup.PostedFile.FileName))) < 0 Then FileOK = False
             If FileOK Then
                 Dim random As New Random()
                 Dim filename As String = ""
@@ -151,9 +159,10 @@ Partial Public Class User_UserEdit
                 cmd.Parameters.AddWithValue("@PracticeEmail", Practice_Email)
                 cmd.Parameters.AddWithValue("@PracticeUrl", Practice_Url)
                 cmd.ExecuteNonQuery()
-                Response.Redirect("UserErr.aspx?id=2&mm=" & ERRSTR1)
+                Session("mm") = ERRSTR1
+                Response.Redirect("UserErr.aspx?id=2", False)
             Else
-                Response.Redirect("UserErr.aspx?id=1")
+                Response.Redirect("UserErr.aspx?id=1", False)
             End If
 
 
@@ -169,7 +178,7 @@ Partial Public Class User_UserEdit
             cmd.Parameters.AddWithValue("@PracticeEmail", Practice_Email)
             cmd.Parameters.AddWithValue("@PracticeUrl", Practice_Url)
             cmd.ExecuteNonQuery()
-            Response.Redirect("UserErr.aspx?id=3")
+            Response.Redirect("UserErr.aspx?id=3", False)
         End If
         If Atn.State = ConnectionState.Open Then
             Atn.Close()

@@ -11,7 +11,8 @@ Partial Class User_UserErr
                 tishi.Text = "对不起，修改密码失败，输入原密码错误！"
                 zhuanxiang.NavigateUrl = "javascript:window.history.go(-1);"
             Case 2
-                tishi.Text = "对不起，修改代练吧信息和密码成功！<br/>请记忆新密码：" & Request.QueryString("mm")
+                tishi.Text = "对不起，修改代练吧信息和密码成功！<br/>请记忆新密码：" & Server.HtmlEncode(Session("mm"))
+                Session.Remove("mm")
                 zhuanxiang.NavigateUrl = "javascript:window.history.go(-1);"
             Case 3
                 tishi.Text = "恭喜您，修改代练吧信息成功！"

@@ -31,6 +31,7 @@ Partial Class User_UserManage
             Else
                 ' If no wan_Users row matches the signed-in name, the page returns with the grid
                 ' left unbound.
+                Emlconn.Close()
                 Return
             End If
             reader.Close()
@@ -58,6 +59,7 @@ Partial Class User_UserManage
         ' Example: 23 rows with PageSize 10 give PageCount 3. Index 0 disables P_fist and P_shang,
         ' index 2 disables P_xia and P_wei, and index 1 enables all four.
         If GridView1.PageCount > 1 Then
+            TOGO.Enabled = True
             If (GridView1.PageIndex <= 0) Then
                 P_fist.Enabled = False
                 P_shang.Enabled = False
@@ -75,7 +77,7 @@ Partial Class User_UserManage
                 P_wei.Enabled = True
             End If
         Else
-            ' With one page or none, all four pager links and TOGO are disabled.
+            ' With one page or none, all four pager links and TOGO are disabled; more pages enable TOGO again.
             P_fist.Enabled = False
             P_shang.Enabled = False
             P_xia.Enabled = False
@@ -238,6 +240,7 @@ Partial Class User_UserManage
         If reader.Read() = True Then
             Session("CommandText") = "select * from wan_LeaveWord where ToWho=1 and UserID='" & reader(0).ToString.Trim.Replace("'", "''") & "' order by State,LeaveID desc"
         Else
+            Emlconn.Close()
             Return
         End If
         reader.Close()
@@ -260,8 +263,12 @@ Partial Class User_UserManage
         Dim cmd As New SqlCommand(ConnCommand, Emlconn)
         cmd.Parameters.AddWithValue("@UserName", User_Cookie.GetUser.Trim)
         Dim reader As SqlDataReader = cmd.ExecuteReader()
-        reader.Read()
-        Session("CommandText") = "select * from wan_LeaveWord where ToWho=0 and UserID='" & reader(0).ToString.Trim.Replace("'", "''") & "' order by State,LeaveID desc"
+        If reader.Read() = True Then
+            Session("CommandText") = "select * from wan_LeaveWord where ToWho=0 and UserID='" & reader(0).ToString.Trim.Replace("'", "''") & "' order by State,LeaveID desc"
+        Else
+            Emlconn.Close()
+            Return
+        End If
         reader.Close()
         If Emlconn.State = ConnectionState.Open Then
             Emlconn.Close()

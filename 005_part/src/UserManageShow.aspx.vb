@@ -28,12 +28,17 @@ Partial Class User_UserManageShow
                 Dim command As New SqlCommand()
                 command.Connection = connection
 
-                command.CommandText = "select * from wan_LeaveWord where LeaveID=@LeaveID"
+                ' Only the signed-in studio's own messages are shown.
+                command.CommandText = "select * from wan_LeaveWord where LeaveID=@LeaveID and UserID in (select UserID from wan_Users where UserName=@UserName)"
                 command.Parameters.AddWithValue("@LeaveID", LeaveID)
+                command.Parameters.AddWithValue("@UserName", User_Cookie.GetUser().Trim())
                 Dim reader As SqlDataReader
                 reader = command.ExecuteReader()
                 Dim repstring As String
-                reader.Read()
+                If Not reader.Read() Then
+                    connection.Close()
+                    Return
+                End If
 
                 If CInt(reader("ToWho").ToString) = 1 Then
                     NickName.Text = User_Cookie.GetUser().ToString
@@ -109,11 +114,13 @@ Partial Class User_UserManageShow
         Dim command As New SqlCommand()
         command.Connection = connection
 
-        command.CommandText = "update wan_LeaveWord set IsReply=1 where LeaveID=@LeaveID"
+        ' Both updates touch only the signed-in studio's own message.
+        command.CommandText = "update wan_LeaveWord set IsReply=1 where LeaveID=@LeaveID and UserID in (select UserID from wan_Users where UserName=@UserName)"
         command.Parameters.AddWithValue("@LeaveID", LeaveID)
+        command.Parameters.AddWithValue("@UserName", User_Cookie.GetUser().Trim())
         command.ExecuteNonQuery()
 
-        command.CommandText = "update wan_LeaveWord set ReplyContent=@ReplyContent,ReplyTime=@ReplyTime where LeaveID=@LeaveID"
+        command.CommandText = "update wan_LeaveWord set ReplyContent=@ReplyContent,ReplyTime=@ReplyTime where LeaveID=@LeaveID and UserID in (select UserID from wan_Users where UserName=@UserName)"
         command.Parameters.AddWithValue("@ReplyContent", str)
         command.Parameters.AddWithValue("@ReplyTime", CStr(Now))
         command.ExecuteNonQuery()

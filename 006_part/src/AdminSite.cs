@@ -329,9 +329,8 @@ public class AdminSite
         }
         else
         {
-            // On no match, the reader is left open and Data_Close is skipped, so the shared
-            // connection stays busy.
             mystring = "查无此人";
+            Data_Close();
         }
         return mystring;
     }
@@ -432,14 +431,14 @@ public class AdminSite
         if (Data_Reader.Read())
         {
             string RecordNo = Data_Reader[0].ToString();
+            Data_Reader.Close();
+            Data_Close();
             // Commas around the page number make the match exact: with RoleNo ",1,12," page 1
             // matches and page 2 does not. RoleNo must therefore start and end with a comma.
             string _PageNo = "," + PageNo.ToString() + ",";
             if (RecordNo.IndexOf(_PageNo) >= 0)
             {
 
-                // The function returns without closing the reader, so the shared connection stays
-                // busy until the next Data_Close.
                 return true;
             }
             else
@@ -450,6 +449,8 @@ public class AdminSite
         }
         else
         {
+            Data_Reader.Close();
+            Data_Close();
             return false;
         }
     }
@@ -468,10 +469,13 @@ public class AdminSite
             // name under App_Themes.
             string reststr = "<link href='App_Themes/" + dr[0].ToString() + "/StyleSheet.css' rel='stylesheet' type='text/css' />";
             dr.Close();
+            Data_Close();
             return reststr;
         }
         else
         {
+            dr.Close();
+            Data_Close();
             // Falls back to the Win theme when no style row has IsDefault=1.
             return "<link href='App_Themes/Win/StyleSheet.css' type='text/css' rel='stylesheet' />";
         }

@@ -20,12 +20,12 @@ public class UserSite
     public void OutTime()
     {
         // Cookie
-        HttpCookie cookieUserID = HttpContext.Current.Request.Cookies.Get("UserName");
-        if (cookieUserID == null)
+        if (LoginName() == null)
         {
             HttpContext.Current.Response.Write("<script language='javascript'>alert('用户登录超时，请重新登录！请勿非法登录！')</script>");
 
             HttpContext.Current.Response.Write("<script language='javascript'>window.parent.location.href='../Default.aspx'</script>");
+            HttpContext.Current.Response.End();
         }
 
     }
@@ -59,13 +59,45 @@ public class UserSite
     /// </summary>
     public string GetUser()
     {
-        HttpCookie  cookieUserID = HttpContext.Current.Request.Cookies.Get("UserName");
+        string cookieUserID = LoginName();
         string userName = "您还没有登录";
         if (cookieUserID != null)
         {
-            userName = cookieUserID.Value.Trim();
+            userName = cookieUserID.Trim();
         }
         return userName;
+    }
+    #endregion
+
+    #region 登录cookie
+    /// <summary>
+    /// 登录时写入的UserName cookie：用户名放在签名加密的票据里，客户端无法伪造
+    /// </summary>
+    public static HttpCookie LoginCookie(string userName)
+    {
+        return new HttpCookie("UserName", FormsAuthentication.Encrypt(new FormsAuthenticationTicket(userName, false, 30)));
+    }
+
+    /// <summary>
+    /// UserName cookie里签名有效的用户名；没有cookie或签名不对时为null。票据只用来签名，
+    /// cookie仍和从前一样在浏览器关闭时失效
+    /// </summary>
+    public static string LoginName()
+    {
+        HttpCookie cookie = HttpContext.Current.Request.Cookies.Get("UserName");
+        if (cookie == null)
+        {
+            return null;
+        }
+        try
+        {
+            FormsAuthenticationTicket ticket = FormsAuthentication.Decrypt(cookie.Value);
+            return ticket == null ? null : ticket.Name;
+        }
+        catch (Exception)
+        {
+            return null;
+        }
     }
     #endregion
 

@@ -9,7 +9,7 @@ Imports Xunit
 
 ''' <summary>
 ''' The studio user centre (User/, Visual Basic code-behind) driven through the running site by a
-''' studio logged in with the UserName cookie, on rows each test makes for itself.
+''' studio logged in through the front site's login box, on rows each test makes for itself.
 ''' </summary>
 Public Class UserCentreTests
 
@@ -21,7 +21,7 @@ Public Class UserCentreTests
         Public B As New Browser()
     End Class
 
-    ''' <summary>A new studio: wan_Users (State 1) + wan_Practice, and a browser carrying its login cookie.</summary>
+    ''' <summary>A new studio: wan_Users (State 1) + wan_Practice, and a browser it has logged in with.</summary>
     Private Shared Function NewStudio(Optional password As String = "old123") As Studio
         Dim s As New Studio()
         s.Name = Db.Unique("u13")
@@ -30,7 +30,7 @@ Public Class UserCentreTests
         s.UserID = CInt(Db.Scalar("select UserID from wan_Users where UserName=@p0", s.Name))
         Db.Execute("insert wan_Practice (UserID,PracticeName,AddressID,BankID,PracticeBCardID,PracticeRealName,PracticeQQ) values (@p0,@p1,1,1,'6222000011112222','张三','10000')", s.UserID, s.PracticeName)
         s.PracticeID = CInt(Db.Scalar("select PracticeID from wan_Practice where UserID=@p0", s.UserID))
-        s.B.Cookies.SetCookies(Browser.Root, "UserName=" & s.Name & "; path=/") ' as the front login sets it
+        s.B.LoginStudio(s.Name, password)
         Return s
     End Function
 
@@ -91,6 +91,13 @@ Public Class UserCentreTests
         b.Get("User/UserSite.aspx")
         Assert.Contains("alert('用户登录超时", b.Html)
         Assert.Contains("window.parent.location.href='../Default.aspx'", b.Html)
+        Assert.DoesNotContain("<form", b.Html) ' nothing of the page itself follows
+        Dim s = NewStudio()
+        Dim forged As New Browser()
+        forged.Cookies.SetCookies(Browser.Root, "UserName=" & s.Name & "; path=/") ' a cookie no login signed
+        forged.Get("User/UserSite.aspx")
+        Assert.Contains("alert('用户登录超时", forged.Html)
+        Assert.DoesNotContain(s.Name, forged.Html)
     End Sub
 
     <Fact>
@@ -162,6 +169,12 @@ Public Class UserCentreTests
         s.B.Post("Title", changed, "gonggao", "修改公告")
         Assert.Equal("/User/UserErr.aspx?id=9", s.B.Url.PathAndQuery)
         Assert.Equal(changed, Db.Scalar("select NoticeTitle from wan_PrNotice where NoticeID=@p0", id).ToString())
+        Dim other = NewStudio(), foreign = Db.Unique("他人")
+        Db.Execute("insert wan_PrNotice (UserID,NoticeTitle,NoticeBody) values (@p0,@p1,'别人的公告正文别人的公告正文别人的公告正文')", other.UserID, foreign)
+        Dim foreignId = CInt(Db.Scalar("select NoticeID from wan_PrNotice where NoticeTitle=@p0", foreign))
+        s.B.Get("User/AnnouncementAdd.aspx?id=" & foreignId) ' another studio's notice is not this studio's to change
+        s.B.Post("Title", changed, "gonggao", "修改公告")
+        Assert.Equal(foreign, Db.Scalar("select NoticeTitle from wan_PrNotice where NoticeID=@p0", foreignId).ToString())
     End Sub
 
     <Fact>
@@ -252,6 +265,17 @@ Public Class UserCentreTests
         Dim row = Db.Table("select BankID,PracticeBCardID from wan_Practice where UserID=@p0", s.UserID).Rows(0)
         Assert.Equal(bank, row(0).ToString())
         Assert.Equal("6222999988887777", row(1).ToString())
+        Dim newBank = Db.Unique("银行")
+        Db.Execute("insert wan_Bank (BankID,BankName) values (91,@p0)", newBank) ' ids need not run on from the list's order
+        Try
+            s.B.Get("User/UserBills.aspx")
+            s.B.Post("DropDownList1", s.B.Option("DropDownList1", newBank), "CardID", "<6222>", "Button3", "修改收款帐号")
+            row = Db.Table("select BankID,PracticeBCardID from wan_Practice where UserID=@p0", s.UserID).Rows(0)
+            Assert.Equal("91", row(0).ToString())
+            Assert.Equal("6222", row(1).ToString())
+        Finally
+            Db.Execute("delete from wan_Bank where BankID=91")
+        End Try
     End Sub
 
     ' ---- profile ----
@@ -264,7 +288,7 @@ Public Class UserCentreTests
         Assert.Equal(s.PracticeName, Label(s.B, "username"))
         Assert.Equal("10000", s.B.Form()("oicq"))
         Dim region = s.B.Option("szqy", "上海")
-        s.B.Post("szqy", region, "oicq", "55555", "dlbjs", "专业代练", "xijs", "<p>详细介绍</p>", "youjian", "a@b.cn", "Button1", "保存修改")
+        s.B.Post("szqy", region, "oicq", "<55555>", "dlbjs", "专业代练", "xijs", "<p>详细介绍</p>", "youjian", "a@b.cn", "Button1", "保存修改")
         Assert.Equal("/User/UserErr.aspx?id=3", s.B.Url.PathAndQuery)
         Dim row = Db.Table("select AddressID,PracticeQQ,PracticeSimple,PracticeIntro,PracticeEmail from wan_Practice where UserID=@p0", s.UserID).Rows(0)
         Assert.Equal({region, "55555", "专业代练", "<p>详细介绍</p>", "a@b.cn"}, row.ItemArray.Select(Function(v) v.ToString()).ToArray())
@@ -281,7 +305,8 @@ Public Class UserCentreTests
         Assert.Equal(Db.Hash("old123"), Db.Scalar("select Password from wan_Users where UserID=@p0", s.UserID).ToString())
         s.B.Get("User/UserEdit.aspx")
         s.B.Post("jiumm", "old123", "xmm", "new456", "cxmm", "new456", "oicq", "66666", "Button1", "保存修改")
-        Assert.StartsWith("/User/UserErr.aspx?id=2", s.B.Url.PathAndQuery)
+        Assert.Equal("/User/UserErr.aspx?id=2", s.B.Url.PathAndQuery) ' the new password stays out of the address
+        Assert.Contains("请记忆新密码：new456", s.B.Text)
         Assert.Equal(Db.Hash("new456"), Db.Scalar("select Password from wan_Users where UserID=@p0", s.UserID).ToString())
         Assert.Equal("66666", Db.Scalar("select PracticeQQ from wan_Practice where UserID=@p0", s.UserID).ToString())
     End Sub
@@ -300,13 +325,16 @@ Public Class UserCentreTests
         End Using
         Dim saved = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../../../web" & url.Replace("\", "/"))
         If File.Exists(saved) Then File.Delete(saved)
+        s.B.Get("User/UserEdit.aspx") ' a file not named as a picture is not taken, whatever its type says
+        s.B.Upload("userup", "logo.txt", "image/gif", gif, "uptu", "C:\fakepath\logo.txt", "Button1", "保存修改")
+        Assert.DoesNotMatch("^\\Picture\\", Db.Scalar("select PracticeUrl from wan_Practice where UserID=@p0", s.UserID).ToString())
     End Sub
 
     ' ---- messages ----
 
     <Theory>
     <InlineData(1, "输入原密码错误", "javascript:window.history.go(-1);")>
-    <InlineData(2, "请记忆新密码：abc", "javascript:window.history.go(-1);")>
+    <InlineData(2, "请记忆新密码：", "javascript:window.history.go(-1);")>
     <InlineData(3, "修改代练吧信息成功", "javascript:window.history.go(-1);")>
     <InlineData(4, "修改当前使用汇款帐号成功", "javascript:window.history.go(-1);")>
     <InlineData(5, "未知错误", "javascript:window.history.go(-1);")>
@@ -317,8 +345,9 @@ Public Class UserCentreTests
     <InlineData(0, "系统出现未知错误", "javascript:window.history.go(-1);")>
     Public Sub ResultPageShowsTheMessageAndTheWayOn(id As Integer, message As String, link As String)
         Dim b As New Browser()
-        b.Get("User/UserErr.aspx?id=" & id & "&mm=abc")
+        b.Get("User/UserErr.aspx?id=" & id & "&mm=<<abc>>")
         Assert.Contains(message, b.Text)
+        Assert.DoesNotContain("abc", b.Text) ' the new password comes from the session, never from the address
         Assert.Contains("id=""zhuanxiang"" href=""" & link & """", b.Html)
     End Sub
 
@@ -340,14 +369,19 @@ Public Class UserCentreTests
     Public Sub MessageBoxListsSentAndReceivedAndDeletesOwn()
         Dim s = NewStudio()
         Dim sent = Db.Unique("发出"), got = Db.Unique("收到")
+        For i = 1 To 10
+            Db.Execute("insert wan_LeaveWord (LeaveTitle,ToWho,UserID,State) values ('早先的通知',0,@p0,1)", s.UserID)
+        Next
         Db.Execute("insert wan_LeaveWord (LeaveTitle,ToWho,UserID,IsReply) values (@p0,1,@p2,1),(@p1,0,@p2,0)", sent, got, s.UserID)
         s.B.Get("User/UserManage.aspx")
+        Assert.Matches("<input[^>]*name=""TOGO""[^>]*disabled", s.B.Html) ' one page
         Assert.Contains(sent, s.B.Html)
         Assert.DoesNotContain(got, s.B.Html)
         Assert.Contains(s.Name, s.B.Text)
         s.B.PostBack("shou")
         Assert.Contains(got, s.B.Html)
         Assert.DoesNotContain(sent, s.B.Html)
+        Assert.DoesNotMatch("<input[^>]*name=""TOGO""[^>]*disabled", s.B.Html) ' two pages
         Assert.Contains("img/folder.gif", s.B.Html)
         Assert.Contains(Db.Scalar("select CompanyName from wan_Company").ToString(), s.B.Text)
         Dim id = Db.Scalar("select LeaveID from wan_LeaveWord where LeaveTitle=@p0", got)
@@ -355,6 +389,9 @@ Public Class UserCentreTests
         s.B.PostBack(RowButton(s.B, got, "S_Delete"))
         Assert.Equal(0, CInt(Db.Scalar("select count(*) from wan_LeaveWord where LeaveTitle=@p0", got)))
         Assert.DoesNotContain(got, s.B.Html)
+        Db.Execute("delete from wan_Users where UserID=@p0", s.UserID) ' the studio is removed while it is signed in
+        s.B.PostBack("shou")
+        s.B.PostBack("send")
     End Sub
 
     <Fact>
@@ -372,6 +409,14 @@ Public Class UserCentreTests
         Dim row = Db.Table("select IsReply,ReplyContent from wan_LeaveWord where LeaveID=@p0", id).Rows(0)
         Assert.Equal(1, CInt(row(0)))
         Assert.Equal("已核对ok", row(1).ToString())
+        Dim other = NewStudio(), foreign = Db.Unique("他人的信")
+        Db.Execute("insert wan_LeaveWord (LeaveTitle,LeaveBody,ToWho,UserID) values (@p0,'别人的内容',0,@p1)", foreign, other.UserID)
+        Dim foreignId = Db.Scalar("select LeaveID from wan_LeaveWord where LeaveTitle=@p0", foreign)
+        s.B.Get("User/UserManageShow.aspx?id=" & foreignId.ToString()) ' another studio's message is not shown
+        Assert.DoesNotContain(foreign, s.B.Html)
+        s.B.Post("ReplyContent", "不是我的", "reixinxi", "回复") ' nor answered
+        row = Db.Table("select IsReply,State,ReplyContent from wan_LeaveWord where LeaveID=@p0", foreignId).Rows(0)
+        Assert.Equal({"0", "0", ""}, row.ItemArray.Select(Function(v) v.ToString()).ToArray())
     End Sub
 
     <Fact>

@@ -166,6 +166,9 @@ public class AdminContentTests
         Assert.StartsWith("第1页", PageLabel(b));
         b.Post("txtGoPage", (pages + 1).ToString(), "btnGO", "GO");
         Assert.StartsWith("第1页", PageLabel(b)); // a page past the end leaves the page as it was
+        b.PostBack("btnNext");
+        b.Post("txtGoPage", "二", "btnGO", "GO");
+        Assert.StartsWith("第2页", PageLabel(b)); // and so does text that is no number
         Db.Execute("delete from " + p.Table + " where " + p.TitleCol + " like @p0", prefix + "%");
     }
 
@@ -174,10 +177,14 @@ public class AdminContentTests
     {
         var title = Db.Unique("改");
         var id = Insert(p, title);
+        var other = Insert(p, Db.Unique("他"));
         var b = new Browser().LoginAdmin();
         b.Get("Admin/" + p.Page + ".aspx");
         Assert.Contains("disabled", Regex.Match(b.Html, "<input[^>]*name=\"btnEdit\"[^>]*>").Value);
         b.PostBack(RowButton(b, p, id, "editBtn"));
+        var second = new Browser().LoginAdmin(); // meanwhile another admin opens another row
+        second.Get("Admin/" + p.Page + ".aspx");
+        second.PostBack(RowButton(second, p, other, "editBtn"));
         Assert.Equal(title, b.Form()[p.TitleBox]);
         Assert.Equal(p == Games ? "30" : "<p>正文</p>", b.Form()[p.BodyBox]);
         Assert.DoesNotContain("disabled", Regex.Match(b.Html, "<input[^>]*name=\"btnEdit\"[^>]*>").Value);
@@ -186,6 +193,7 @@ public class AdminContentTests
         var row = Db.Table("select " + p.TitleCol + "," + p.BodyCol + " from " + p.Table + " where " + p.Id + "=@p0", id).Rows[0];
         Assert.Equal(title + "新", row[0]);
         Assert.Equal(p == Games ? "99" : "<p>新正文</p>", row[1].ToString());
+        Assert.StartsWith("他", Db.Scalar("select " + p.TitleCol + " from " + p.Table + " where " + p.Id + "=@p0", other).ToString());
     }
 
     [Theory, MemberData(nameof(ListPages))]

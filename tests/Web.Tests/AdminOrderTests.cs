@@ -112,10 +112,12 @@ public class AdminOrderTests
         b.Post("txtBusinessID", a.ToString(), "btnBusinessID", "查询");
         Assert.Contains("共1条记录", b.Text);
         Assert.Contains(Chk(a), b.Html);
+        Db.Execute("update wan_Business set GameMessage='<<急单>> 周末前完成' where BusinessID=@p0", c);
         b.Get("Admin/dd.aspx?id=" + c);
         Assert.Contains("订单详细信息", b.Text);
         Assert.Contains("10天等级1-60", b.Text);
         Assert.Contains(st, b.Text);
+        Assert.Contains("&lt;&lt;急单&gt;&gt; 周末前完成", b.Html); // what the customer typed is shown as text
     }
 
     [Fact]
@@ -126,6 +128,8 @@ public class AdminOrderTests
         var sum = Regex.Match(b.Text, "共\\d+条记录").Value;
         b.Post("txtBusinessID", "", "btnBusinessID", "查询");
         Assert.Contains(sum, b.Text);
+        b.Post("txtBusinessID", "12号", "btnBusinessID", "查询"); // no order has a number that is not a number
+        Assert.Contains("共0条记录", b.Text);
         b.Get("Admin/dd.aspx?id=abc");
         Assert.DoesNotContain("订单详细信息", b.Text);
         Assert.DoesNotContain("name=\"checkboxname\"", b.Html);
@@ -360,6 +364,10 @@ public class AdminOrderTests
         Assert.Equal(st, pay[0]["PayToName"]);
         Assert.Equal(new DateTime(2024, 1, 2), Convert.ToDateTime(pay[0]["PayTime"]));
         Assert.Contains("已结算", b.Row(Cell(a)));
+        // An amount that is no number stores no payment, and the order stays unsettled.
+        Assert.ThrowsAny<Exception>(() => b.Post("DDID", c.ToString(), "JinE", "十元", "jisuandingdan", "结算"));
+        Assert.Equal(0, Convert.ToInt32(Col("wan_Business", "JieSuan", "BusinessID", c)));
+        Assert.Equal(0, Convert.ToInt32(Db.Scalar("select count(*) from wan_Pay where BusinessID=@p0", c)));
     }
 
     // ================= Admin/dlddshowN.aspx =================
@@ -369,7 +377,9 @@ public class AdminOrderTests
         int g = Game(), p = Studio(out var st);
         int a = Order(g, p, st, 1), o = Order(g, p, st, 1, startDays: -20, jieSuan: 1);
         var b = new Browser().LoginAdmin();
+        Db.Execute("update wan_Business set GameMessage='<<急单>>' where BusinessID=@p0", a);
         b.Get("Admin/dlddshowN.aspx?BusinessID=" + a);
+        Assert.Contains("&lt;&lt;急单&gt;&gt;", b.Html);
         Assert.Contains("剩余10天", b.Text);
         Assert.Contains("代练中", b.Text);
         Assert.Contains("未结算", b.Text);
@@ -451,6 +461,10 @@ public class AdminOrderTests
         Assert.Equal(66.6m, Convert.ToDecimal(pay[0]["Money"]));
         Assert.Equal(st, pay[0]["PayToName"]);
         Assert.Contains("已结算", b.Row(Cell(a)));
+        int c = Order(g, p, st, 1); // an amount that is no number stores no payment, and the order stays unsettled
+        Assert.ThrowsAny<Exception>(() => b.Post("DDID", c.ToString(), "JinE", "十元", "jisuandingdan", "结算"));
+        Assert.Equal(0, Convert.ToInt32(Col("wan_Business", "JieSuan", "BusinessID", c)));
+        Assert.Equal(0, Convert.ToInt32(Db.Scalar("select count(*) from wan_Pay where BusinessID=@p0", c)));
     }
 
     // ================= Admin/wanPay.aspx =================
@@ -480,8 +494,10 @@ public class AdminOrderTests
     {
         int g = Game(), p = Studio(out var st);
         int a = Order(g, p, st, 1, task: "7天等级1-50");
+        Db.Execute("update wan_Business set GameMessage='<<急单>>' where BusinessID=@p0", a);
         var b = new Browser().LoginAdmin();
         b.Get("Admin/wanPay.aspx?id=" + a);
+        Assert.Contains("&lt;&lt;急单&gt;&gt;", b.Html);
         Assert.Contains("订单详细信息", b.Text);
         Assert.Contains("7天等级1-50", b.Text);
         Assert.Contains(st, b.Text);
@@ -507,6 +523,8 @@ public class AdminOrderTests
         Assert.Contains("共2条记录", b.Text);
         Assert.Contains(PayCell(n1), b.Html);
         Assert.Contains(PayCell(n3), b.Html);
+        b.Post("txtBusinessID", "12号", "btnBusinessID", "查询");
+        Assert.Contains("共0条记录", b.Text);
     }
 
     [Fact]
@@ -571,20 +589,31 @@ public class AdminOrderTests
     {
         int g = Game(), p = Studio(out var st);
         int a = Order(g, p, st, 1);
-        string n1 = Db.Unique("pa"), n2 = Db.Unique("pa");
-        var b = new Browser().LoginAdmin();
-        b.Get("Admin/wanPay.aspx");
-        Assert.Equal(DateTime.Today.ToString("yyyy-MM-dd"), b.Form()["txtPayTime"]);
-        b.Post("txtBusiness", a.ToString(), "ddlBank", b.Option("ddlBank", "中国建设银行"), "txtPayName", n1, "txtMoney", "88.50", "txtPayTime", "2024-03-05", "Button4", "添加");
-        Assert.Contains("代练吧汇款信息添加成功", b.Html);
-        var pay = Db.Table("select BusinessID,BankID,Money,PayTime,State from wan_Pay where PayName=@p0", n1).Rows;
-        Assert.Single(pay);
-        Assert.Equal(a, Convert.ToInt32(pay[0]["BusinessID"]));
-        Assert.Equal(3, Convert.ToInt32(pay[0]["BankID"]));
-        Assert.Equal(88.5m, Convert.ToDecimal(pay[0]["Money"]));
-        Assert.Equal(new DateTime(2024, 3, 5), Convert.ToDateTime(pay[0]["PayTime"]));
-        b.Post("txtBusiness", a.ToString(), "txtPayName", n2, "txtMoney", "", "Button4", "添加");
-        Assert.Null(Db.Scalar("select PayID from wan_Pay where PayName=@p0", n2));
+        string n1 = Db.Unique("pa"), n2 = Db.Unique("pa"), n3 = Db.Unique("pa"), bank = Db.Unique("银行");
+        Db.Execute("insert into wan_Bank (BankID,BankName) values (90,@p0)", bank); // ids need not run on from the list's order
+        try
+        {
+            var b = new Browser().LoginAdmin();
+            b.Get("Admin/wanPay.aspx");
+            Assert.Equal(DateTime.Today.ToString("yyyy-MM-dd"), b.Form()["txtPayTime"]);
+            b.Post("txtBusiness", a.ToString(), "ddlBank", b.Option("ddlBank", "中国建设银行"), "txtPayName", n1, "txtMoney", "88.50", "txtPayTime", "2024-03-05", "Button4", "添加");
+            Assert.Contains("代练吧汇款信息添加成功", b.Html);
+            var pay = Db.Table("select BusinessID,BankID,Money,PayTime,State from wan_Pay where PayName=@p0", n1).Rows;
+            Assert.Single(pay);
+            Assert.Equal(a, Convert.ToInt32(pay[0]["BusinessID"]));
+            Assert.Equal(3, Convert.ToInt32(pay[0]["BankID"]));
+            Assert.Equal(88.5m, Convert.ToDecimal(pay[0]["Money"]));
+            Assert.Equal(new DateTime(2024, 3, 5), Convert.ToDateTime(pay[0]["PayTime"]));
+            b.Post("txtBusiness", a.ToString(), "ddlBank", b.Option("ddlBank", bank), "txtPayName", n3, "txtMoney", "9", "txtPayTime", "2024-03-06", "Button4", "添加");
+            Assert.Equal(90, Convert.ToInt32(Db.Scalar("select BankID from wan_Pay where PayName=@p0", n3)));
+            var all = AllPages(b); // the list then shows each payment once, with its bank
+            Assert.Single(Regex.Matches(all, Regex.Escape(PayCell(n1))));
+            Assert.Contains("中国建设银行", Row(all, PayCell(n1)));
+            Assert.Contains(bank, Row(all, PayCell(n3)));
+            b.Post("txtBusiness", a.ToString(), "txtPayName", n2, "txtMoney", "", "Button4", "添加");
+            Assert.Null(Db.Scalar("select PayID from wan_Pay where PayName=@p0", n2));
+        }
+        finally { Db.Execute("delete from wan_Pay where BankID=90"); Db.Execute("delete from wan_Bank where BankID=90"); }
     }
 
     // ================= Admin/Online.aspx =================

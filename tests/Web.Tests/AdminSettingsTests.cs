@@ -190,6 +190,11 @@ public class AdminSettingsTests
         b.Get("Admin/AddGuang.aspx");
         Assert.Contains("上传图片的格式必须为.jpg格式", b.Upload("UpPhoto1", "a.gif", "image/gif", Gif, "btnSave1", "上传"));
         Assert.Contains("上传图片的大小不能超过200K", b.Upload("UpPhoto2", "b.jpg", "image/jpeg", Big, "btnSave2", "上传"));
+        // A file whose name is not a picture's is refused even when the browser calls it a picture.
+        Assert.Contains("上传图片的格式必须为.jpg格式", b.Upload("UpPhoto1", "a.txt", "image/jpeg", Jpeg, "btnSave1", "上传"));
+        Assert.Contains("上传图片的格式必须为.jpg格式", b.Upload("UpPhoto3", "c.txt", "image/gif", Gif, "BtnDuiLian", "生成广告"));
+        Assert.ThrowsAny<Exception>(() => Fetch("Picture/01.txt"));
+        Assert.ThrowsAny<Exception>(() => Fetch("Picture/d01.txt"));
         b.Post("btnSave1", "上传");
         Assert.Contains("请选择上传图片", b.Html);
     }
@@ -232,6 +237,9 @@ public class AdminSettingsTests
             Assert.Contains("disabled", Regex.Match(b.Html, "<input[^>]*name=\"btnEdit\"[^>]*>").Value);
             b.PostBack(b.Target(name, "lnkEdit"));
             Assert.Equal(name, Browser.Attr(Regex.Match(b.Html, "<input[^>]*name=\"txtRealName\"[^>]*>").Value, "value"));
+            var second = Admin(); // meanwhile another admin opens the other row
+            second.Get("Admin/OnLineManageX.aspx");
+            second.PostBack(second.Target(other, "lnkEdit"));
             b.Post("txtRealName", name + "改", "txtCustomQQ", "123456", "btnEdit", "修改");
             Assert.Contains("客服数据修改成功", b.Html);
             Assert.Equal("123456", Db.Scalar("select CustomQQ from wan_Custom where RealName=@p0", name + "改"));
@@ -252,6 +260,9 @@ public class AdminSettingsTests
             b.Get("Admin/PayMentManage.aspx");
             Assert.Contains(other, b.Text);
             b.PostBack(b.Target(name, "lnkEdit"));
+            var admin2 = Admin(); // meanwhile another admin opens the other row
+            admin2.Get("Admin/PayMentManage.aspx");
+            admin2.PostBack(admin2.Target(other, "lnkEdit"));
             b.Post("txtPayMentName", name, "txtPayMentDetail", "户名：甲 账号：1", "btnEdit", "修改");
             Assert.Contains("数据修改成功", b.Html);
             Assert.Equal("户名：甲 账号：1", Db.Scalar("select PayMentDetail from wan_PayMent where PayMentName=@p0", name));
@@ -325,6 +336,9 @@ public class AdminSettingsTests
             Assert.Contains("2088000000000000", b.Text);
             b.PostBack(b.Target("支付宝", "lnkEdit"));
             Assert.Contains("alipay-seller@example.com", b.Html);
+            var second = Admin(); // meanwhile another admin opens the other gateway
+            second.Get("Admin/OnLinePayManage.aspx");
+            second.PostBack(second.Target("网银在线", "lnkEdit"));
             var key = Db.Unique("key");
             b.Post("txtOnlineIntro", "2088111122223333", "txtOnlineAccount", "seller@example.org", "txtOnlineKey", key, "btnEdit", "修改");
             Assert.Contains("数据修改成功", b.Html);

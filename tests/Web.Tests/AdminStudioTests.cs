@@ -171,7 +171,7 @@ public class AdminStudioTests : IDisposable
         Assert.Contains("已审核", b.Row(a));
         var f = new Browser();
         Assert.True(FrontLogin(f, a));
-        Assert.Equal(a, f.Cookies.GetCookies(Browser.Root)["UserName"].Value);
+        Assert.NotNull(f.Cookies.GetCookies(Browser.Root)["UserName"]);
         b.Post(Box(b, a), "on", "BatchLock", "锁定");
         Assert.Equal(2, State(a)); Assert.Equal(1, State(c));
         Assert.False(FrontLogin(new Browser(), a));
@@ -267,6 +267,8 @@ public class AdminStudioTests : IDisposable
     {
         var a = Db.Unique("lf");
         var id = Studio(a);
+        var practice = PracticeId(a);
+        Db.Execute("update wan_Practice set PracticeName=@p0 where PracticeID=@p1", "<<" + a + ">>", practice);
         string unread = a + "未读", read = a + "已读", replied = a + "已回", sent = a + "发出";
         Message(unread, 1, id); Message(read, 1, id); Message(replied, 1, id); Message(sent, 0, id);
         Db.Execute("update wan_LeaveWord set State=1 where LeaveTitle in (@p0,@p1)", read, replied);
@@ -279,7 +281,8 @@ public class AdminStudioTests : IDisposable
         Assert.Contains(unread, b.Text); Assert.Contains(read, b.Text); Assert.DoesNotContain(replied, b.Text); Assert.DoesNotContain(sent, b.Text);
         b.PostBack("LinkButton1");
         Assert.Contains(sent, b.Text); Assert.DoesNotContain(unread, b.Text);
-        Assert.Contains("../DLPage.aspx?ID=" + PracticeId(a), b.Row(sent));
+        Assert.Contains("../DLPage.aspx?ID=" + practice, b.Row(sent));
+        Assert.Contains("&lt;&lt;" + a + "&gt;&gt;", b.Row(sent)); // the studio's name is shown as text
     }
 
     [Fact]
@@ -348,9 +351,10 @@ public class AdminStudioTests : IDisposable
     {
         var a = Db.Unique("rn"); var title = a + "通知";
         var id = Message(title, 0, Studio(a));
+        Db.Execute("update wan_Practice set PracticeName=@p0 where PracticeName=@p1", "<<" + a + ">>", a);
         var b = new Browser().LoginAdmin();
         b.Get("Admin/lyshowN.aspx?LeaveID=" + id);
-        Assert.Contains(a, b.Text); Assert.Contains("网站客服", b.Text);
+        Assert.Contains("&lt;&lt;" + a + "&gt;&gt;", b.Html); Assert.Contains("网站客服", b.Text);
         Assert.Matches("<input[^>]*queding[^>]*disabled", b.Html);
         Assert.Equal(0, Int("select State from wan_LeaveWord where LeaveID=@p0", id)); // the studio has not read it
         foreach (var q in new[] { "", "?LeaveID=", "?LeaveID=abc" })
@@ -381,15 +385,20 @@ public class AdminStudioTests : IDisposable
     {
         var t = Db.Unique("gr");
         var id = Guest(t);
+        var other = Guest(t + "他");
         var b = new Browser().LoginAdmin();
         b.Get("Admin/wzlz.aspx");
         Assert.Matches("<input[^>]*name=\"btnEdit\"[^>]*disabled", b.Html);
         b.PostBack(b.Target("wzlz.aspx?id=" + id + "'", "editBtn"));
+        var second = new Browser().LoginAdmin(); // meanwhile another admin opens another entry
+        second.Get("Admin/wzlz.aspx");
+        second.PostBack(second.Target("wzlz.aspx?id=" + other + "'", "editBtn"));
         b.Post("txtReplyContent", "谢谢您的支持", "btnEdit", "回复");
         Assert.Contains("回复信息成功", b.Html);
         var row = Db.Table("select IsReply,ReplyContent,ReplyUserID from wan_LeaveWord where LeaveID=@p0", id).Rows[0];
         Assert.Equal(1, Convert.ToInt32(row["IsReply"])); Assert.Equal("谢谢您的支持", row["ReplyContent"]);
         Assert.Equal(1, Convert.ToInt32(row["ReplyUserID"]));
+        Assert.Equal(0, Int("select IsReply from wan_LeaveWord where LeaveID=@p0", other));
     }
 
     [Fact]
@@ -423,6 +432,8 @@ public class AdminStudioTests : IDisposable
         b.Post("txtGoPage", "2", "btnGO", "GO");
         Assert.Contains("第2页", b.Text);
         b.Post("txtGoPage", "", "btnGO", "GO"); // empty: stays
+        Assert.Contains("第2页", b.Text);
+        b.Post("txtGoPage", "二", "btnGO", "GO"); // no number: stays
         Assert.Contains("第2页", b.Text);
     }
 }

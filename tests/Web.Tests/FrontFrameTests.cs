@@ -32,13 +32,7 @@ public class FrontFrameTests
 
     static string Cookie(Browser b, string name) => b.Cookies.GetCookies(Browser.Root)[name]?.Value;
 
-    static Browser Login(string name, string password)
-    {
-        var b = new Browser();
-        b.Get("Move.aspx");
-        b.Post(L + "txtUserName", name, L + "txtPassword", password, L + "btnLogin", "登录");
-        return b;
-    }
+    static Browser Login(string name, string password) => new Browser().LoginStudio(name, password);
 
     [Fact]
     public void MasterShowsLogoSkinTitleFooterNoticesAndHelps()
@@ -75,7 +69,8 @@ public class FrontFrameTests
     {
         var name = MakeStudio(1);
         var b = Login(name, "secret1");
-        Assert.Equal(name, Cookie(b, "UserName"));
+        Assert.NotNull(Cookie(b, "UserName"));
+        Assert.DoesNotContain(name, Cookie(b, "UserName")); // signed, not the bare name
         Assert.Contains("欢迎您， " + name, b.Text);
         Assert.Contains("<title>\n\t" + Db.Scalar("select CompanyTitle from wan_Company"), b.Html.Replace("\r", "")); // kept after a postback
         Assert.Contains("href=\"User/User_index.aspx\"", b.Html);

@@ -22,7 +22,7 @@ public class FrontListTests
     /// <summary>A studio (login and profile) in a region levelling the given games; state 1 = approved.</summary>
     static int Studio(string name, int state, int address, params int[] games)
     {
-        Db.Execute("insert into wan_Users (UserName, Password, State) values (@p0, '', @p1)", name, state);
+        Db.Execute("insert into wan_Users (UserName, Password, State) values (@p0, @p1, @p2)", name, Db.Hash("pw"), state);
         int user = Id("select UserID from wan_Users where UserName=@p0", name);
         Db.Execute("insert into wan_Practice (UserID, PracticeName, AddressID, PracticeSimple, PracticeIntro, PracticeQQ, PracticeCardID) values (@p0, @p1, @p2, @p3, '<b>本室介绍</b>', '7654321', '110101199001011234')", user, name, address, "简介" + name);
         int id = Id("select PracticeID from wan_Practice where UserID=@p0", user);
@@ -202,6 +202,9 @@ public class FrontListTests
         Assert.Contains(links[0], Grid(b, "grvSearch"));
         b.PostBack(C + "FistPage");
         Assert.Contains(links[10], Grid(b, "grvSearch"));
+        b.Cookies.SetCookies(Browser.Root, "ASP.NET_SessionId=gone; path=/"); // the session has run out
+        b.PostBack(C + "NextPage");
+        Assert.Contains("页次：2/", b.Text);
     }
 
     [Fact]
@@ -219,7 +222,10 @@ public class FrontListTests
         Assert.DoesNotContain("02087654321", b.Text);
         string studio = Db.Unique("s");
         Studio(studio, 1, 1);
-        b.Cookies.Add(new System.Net.Cookie("UserName", studio, "/", "127.0.0.1"));
+        b.Cookies.Add(new System.Net.Cookie("UserName", studio, "/", "127.0.0.1")); // a cookie no login signed
+        b.Get(url);
+        Assert.DoesNotContain("5551234", b.Text);
+        b = new Browser().LoginStudio(studio, "pw");
         b.Get(url);
         Assert.Contains("QQ： 5551234", b.Text);
         Assert.Contains("电话： 02087654321", b.Text);
@@ -285,6 +291,8 @@ public class FrontListTests
         Assert.Equal("", Grid(b, "grdProgress"));
         b.Post(b.Name("txtID"), yes.ToString(), b.Name("btnID"), "查询");
         Assert.Contains("ID=" + yes + "'", Grid(b, "grdProgress"));
+        b.Post(b.Name("txtID"), yes + "号", b.Name("btnID"), "查询"); // not a number: no order
+        Assert.Equal("", Grid(b, "grdProgress"));
         b.Get("GameSearch.aspx?BusinessID=abc");
         Assert.Equal("", Grid(b, "grdProgress"));
     }
@@ -313,14 +321,19 @@ public class FrontListTests
         int g = Game(gname), p = Studio(studio, 1, 1, g);
         int id = Order(g, "3456789", 1, DateTime.Now.AddDays(-1), practice: p, practiceName: studio);
         string account = "帐号" + Db.Scalar("select GameMessage from wan_Business where BusinessID=@p0", id).ToString().Substring(1);
+        Db.Execute("update wan_Business set Agreemet='<<按时完成>>' where BusinessID=@p0", id);
         var b = new Browser();
         b.Get("Details.aspx?ID=" + id);
+        Assert.Contains("&lt;&lt;按时完成&gt;&gt;", b.Html); // what the customer typed is shown as text
         foreach (var s in new[] { "订单号： " + id, "状态： 代练中", "剩余时间： 剩余5天", "游戏： " + gname, "代练工作室： " + studio, "5天等级从10到60", "点卡： 顾客提供", "审核人： admin" })
             Assert.Contains(s, b.Text);
         Assert.DoesNotContain(account, b.Text);
         Assert.DoesNotContain("3456789", b.Text);
         Assert.DoesNotContain("13912345678", b.Text);
-        b.Cookies.Add(new System.Net.Cookie("UserName", studio, "/", "127.0.0.1"));
+        b.Cookies.Add(new System.Net.Cookie("UserName", studio, "/", "127.0.0.1")); // a cookie no login signed
+        b.Get("Details.aspx?ID=" + id);
+        Assert.DoesNotContain("13912345678", b.Text);
+        b = new Browser().LoginStudio(studio, "pw");
         b.Get("Details.aspx?ID=" + id);
         foreach (var s in new[] { "订单号： " + id, "状态： 代练中", "游戏帐号： " + account, "QQ： 3456789", "手机： 13912345678", "审核人： admin" })
             Assert.Contains(s, b.Text);
@@ -345,7 +358,7 @@ public class FrontListTests
         string gname = Db.Unique("室游");
         int g = Game(gname), other = Game(Db.Unique("室游"));
         var ids = Enumerable.Range(0, 11).Select(i => Studio(Db.Unique("室"), 1, 2, g, other)).ToList();
-        int none = Studio(Db.Unique("室"), 1, 2, other);
+        int none = Studio(Db.Unique("室"), 1, 2, other), waiting = Studio(Db.Unique("室"), 0, 2, g);
         var b = new Browser();
         b.Get("DLSearch.aspx?ID=" + g + "&name=" + Uri.EscapeDataString(gname));
         Assert.Equal(1, Id("select GameNum from wan_Game where GameID=@p0", g));
@@ -357,6 +370,7 @@ public class FrontListTests
         Assert.Contains("页次：2/2", b.Text);
         Assert.All(ids, id => Assert.Contains("DLPage.aspx?ID=" + id + "'", all));
         Assert.DoesNotContain("DLPage.aspx?ID=" + none + "'", all);
+        Assert.DoesNotContain("DLPage.aspx?ID=" + waiting + "'", all); // not yet approved
         Assert.Equal(1, Id("select GameNum from wan_Game where GameID=@p0", g));
 
         b.Get("DLSearch.aspx");
@@ -392,11 +406,13 @@ public class FrontListTests
     {
         int g = Game(Db.Unique("区游"));
         string inHenan = Db.Unique("室"), inZhejiang = Db.Unique("室");
-        int h = Studio(inHenan, 1, 8, g), z = Studio(inZhejiang, 1, 7, g);
+        int h = Studio(inHenan, 1, 8, g), z = Studio(inZhejiang, 1, 7, g), waiting = Studio(Db.Unique("室"), 0, 8, g);
         var b = new Browser();
         b.Get("DLSearch.aspx?idd=8&adname=" + Uri.EscapeDataString("河南"));
         Assert.Contains("地区：河南", b.Text.Replace(" ", ""));
-        Assert.Contains("DLPage.aspx?ID=" + h + "'", AllPages(b, "grvPractice"));
+        var henan = AllPages(b, "grvPractice");
+        Assert.Contains("DLPage.aspx?ID=" + h + "'", henan);
+        Assert.DoesNotContain("DLPage.aspx?ID=" + waiting + "'", henan); // not yet approved
         b.Get("DLSearch.aspx?idd=7&adname=x");
         Assert.DoesNotContain("DLPage.aspx?ID=" + h + "'", AllPages(b, "grvPractice"));
 

@@ -105,6 +105,9 @@ public class OrderTests
         b.Get("Order.aspx");
         PostOrder(b, account, "txtAgreemet", "");
         Assert.EndsWith("/Order.aspx", b.Url.AbsolutePath);
+        b.Get("Order.aspx");
+        PostOrder(b, account, "txtPay", "一百五十"); // a bounty that is no number can't be saved, and the customer is told so
+        Assert.Equal("/Error/Msg.aspx?ErrorUrl=5", b.Url.PathAndQuery);
         Assert.Null(Order(account));
     }
 
@@ -212,6 +215,7 @@ public class OrderTests
     public void AlipayRecordsThePendingPaymentAndSendsTheBuyerToTheSignedGatewayUrl()
     {
         var row = Db.Table("select * from wan_OnlinePay where IsDefault=1 AND OnlinePayID=2").Rows[0]; // as the page reads it
+        var trades = new List<string>();
         foreach (var price in new[] { "100", "35.5" })
         {
             string name = Db.Unique("付");
@@ -221,6 +225,9 @@ public class OrderTests
             Assert.Equal(row["OnlineIntro"], q["partner"]);
             Assert.Equal(row["OnlineAccount"], q["seller_email"]);
             Assert.Equal(price, q["price"]);
+            Assert.Equal(new Uri(Browser.Root, "alipay_return.aspx").AbsoluteUri, q["return_url"]); // this site, not the developer's machine
+            Assert.Equal(new Uri(Browser.Root, "alipay_notify.aspx").AbsoluteUri, q["notify_url"]);
+            trades.Add(q["out_trade_no"]);
             var signed = string.Join("&", q.AllKeys.Where(k => k != "sign" && k != "sign_type").OrderBy(k => k, StringComparer.Ordinal).Select(k => k + "=" + q[k]));
             Assert.Equal(Md5(signed + row["OnlineKey"], "x2", Encoding.UTF8), q["sign"]);
             var pay = Db.Table("select * from wan_Online where PayName=@p0", name).Rows[0];
@@ -228,6 +235,8 @@ public class OrderTests
             Assert.Equal(decimal.Parse(price), Convert.ToDecimal(pay["Money"]));
             Assert.Equal(0, Convert.ToInt32(pay["OnlineState"]));
         }
+        Assert.Matches("^\\d{17}$", trades[0]);
+        Assert.NotEqual(trades[0], trades[1]); // two payments within a minute get their own trade numbers
     }
 
     [Fact]

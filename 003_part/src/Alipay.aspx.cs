@@ -53,9 +53,6 @@ public partial class Alipay : System.Web.UI.Page
             DateTime dtPayOutTime;
             dtPayOutTime = System.DateTime.Now;
             string PayOutTime = dtPayOutTime.ToString("yyyyMMddHHmmssfff");
-            PayOutTime = PayOutTime.Replace("-", "");
-            PayOutTime = PayOutTime.Replace(":", "");
-            PayOutTime = PayOutTime.Replace(" ", "");
 
             //支付网关
             string strUrl = "https://www.alipay.com/cooperate/gateway.do?";
@@ -120,7 +117,6 @@ public partial class Alipay : System.Web.UI.Page
                 insertcall.Parameters.AddWithValue("@Money", T_price.Text);
                 insertcall.ExecuteNonQuery();
             }
-            conn.Close();
             Response.Redirect(MyStr);
         }
         finally

@@ -58,8 +58,7 @@ public class AdminStudioTests : IDisposable
     /// Logs a studio in through the login box on a front page; true when it is let in.
     static bool FrontLogin(Browser f, string name)
     {
-        f.Get("WebSiteInfo.aspx");
-        f.Post(f.Name("txtUserName"), name, f.Name("txtPassword"), "pw", f.Name("btnLogin"), "登录");
+        f.LoginStudio(name, "pw");
         return f.Text.Contains("欢迎您") && !f.Url.AbsolutePath.Contains("Error");
     }
 

@@ -1,9 +1,6 @@
 #pragma warning disable 1591
 
 using System;
-using System.Configuration;
-using System.Data.Common;
-using System.Data.SqlClient;
 using System.Drawing;
 using System.Drawing.Drawing2D;
 using System.Drawing.Imaging;
@@ -13,32 +10,6 @@ using System.Web.SessionState;
 using System.Web.UI;
 using System.Web.UI.HtmlControls;
 using System.Web.UI.WebControls;
-
-/// <summary>
-/// 用户协议编辑页。
-/// </summary>
-public class Admin_AddAgree : Page, IRequiresSessionState {
-
-    protected TextBox txtAgreeBody;
-    protected Button btnSave;
-    protected HtmlForm form1;
-
-    protected void Page_Load(object sender, EventArgs e) {
-        if (!this.Page.IsPostBack) {
-            wan_Agree agree = new wan_Agree();
-            SqlDataReader reader = agree.GetAgree();
-            if (reader.Read()) {
-                txtAgreeBody.Text = reader["AgreeBody"].ToString();
-            }
-            reader.Close();
-        }
-    }
-
-    protected void btnSave_Click(object sender, EventArgs e) {
-        wan_Agree agree = new wan_Agree();
-        agree.UpdateAgree(txtAgreeBody.Text);
-    }
-}
 
 /// <summary>
 /// 广告图片上传及浮动广告脚本生成页。
@@ -312,113 +283,5 @@ public class Admin_AddGuang : Page, IRequiresSessionState {
 
         File.WriteAllText(Server.MapPath(" ../App_Themes/a.js"), script.ToString());
         Response.Write("<script>alert('添加广告成功！');</script>");
-    }
-}
-
-/// <summary>
-/// 代练者详细信息查看页。
-/// </summary>
-public class Admin_newshowN : Page, IRequiresSessionState {
-
-    protected Repeater Repeater1;
-    protected HtmlForm form1;
-
-    private AdminSite Admin_SQL = new AdminSite();
-    private SqlConnection conn = new SqlConnection(ConfigurationManager.ConnectionStrings["SQLCONNECTIONSTRING"].ConnectionString);
-
-    protected void Page_Load(object sender, EventArgs e) {
-        UserSite userSite = new UserSite();
-        if (userSite.admin_NoTop(false)) {
-            return;
-        }
-        if (!this.Page.IsPostBack) {
-            int userId;
-            int.TryParse(Request.QueryString["UserID"], out userId);
-            string sql = "select UserName,PracticeID,PracticeName,AddressName,PracticeRealName,PracticeQQ,PracticePhone,PracticeMobile,PracticeEmail,BankName,PracticeBCardID,wan_Practice.CreateTime,wan_Users.State as State,wan_Users.UserID as UserID from wan_Users,wan_Practice,wan_Address,wan_Bank where wan_Users.UserID=wan_Practice.UserID and wan_Address.AddressID=wan_Practice.AddressID and wan_Practice.BankID=wan_Bank.BankID and wan_Users.UserID=" + userId;
-            Admin_SQL.Repeater_Bind(sql, Repeater1, true);
-        }
-    }
-
-    protected void Repeater1_ItemDataBound(object sender, RepeaterItemEventArgs e) {
-        if (e.Item.ItemType == ListItemType.Item || e.Item.ItemType == ListItemType.AlternatingItem) {
-            DbDataRecord record = (DbDataRecord)e.Item.DataItem;
-            DataList gameList = (DataList)e.Item.FindControl("GameName");
-            conn.Open();
-            SqlCommand command = new SqlCommand();
-            command.Connection = conn;
-            command.CommandText = "select GameName from wan_PGame where PracticeID=@PracticeID";
-            command.Parameters.AddWithValue("@PracticeID", record["PracticeID"]);
-            SqlDataReader reader = command.ExecuteReader();
-            gameList.DataSource = reader;
-            gameList.DataBind();
-            reader.Close();
-            conn.Close();
-        }
-    }
-}
-
-/// <summary>
-/// 首页加盟条款管理页。
-/// </summary>
-public class Admin_dlbjm_indexN : Page, IRequiresSessionState {
-
-    protected Repeater Repeater1;
-    protected TextBox title;
-    protected CuteEditor.Editor zhengwen;
-    protected Button queding;
-    protected Literal Literal1;
-    protected HtmlForm form1;
-
-    private string str = "";
-    private AdminSite Admin_SQL = new AdminSite();
-
-    protected void Page_Load(object sender, EventArgs e) {
-        UserSite userSite = new UserSite();
-        if (userSite.admin_NoTop(false)) {
-            return;
-        }
-        AdminSite adminSite = new AdminSite();
-        if (!adminSite.AdminRole(3000)) {
-            Response.Redirect("Error.aspx");
-            return;
-        }
-        if (!this.Page.IsPostBack) {
-            str = "select JoinID,JoinTitle,JoinTime,Name from wan_Join";
-            Admin_SQL.Repeater_Bind(str, Repeater1, true);
-            if (Request.QueryString["id"] != null) {
-                str = Request.QueryString["id"].ToString();
-                str = Admin_SQL.FiltChar(str);
-                int joinId;
-                if (str.ToString() != "" && int.TryParse(str, out joinId)) {
-                    str = "select JoinTitle,JoinBody from wan_Join where JoinID=" + joinId;
-                    SqlDataReader reader = Admin_SQL.Data_Reader(str);
-                    if (reader.HasRows) {
-                        reader.Read();
-                        title.Text = reader[0].ToString();
-                        zhengwen.Text = reader[1].ToString();
-                        reader.Close();
-                        Admin_SQL.Data_Close();
-                        queding.Enabled = true;
-                        return;
-                    }
-                }
-            } else {
-                queding.Enabled = false;
-            }
-        }
-    }
-
-    protected void queding_Click(object sender, EventArgs e) {
-        string joinTitle = Admin_SQL.FiltChar(title.Text.ToString());
-        string joinBody = zhengwen.Text.ToString().Replace("'", "''");
-        string name = Admin_SQL.GetName(Session["UserID"].ToString()).Replace("'", "''");
-        int joinId;
-        int.TryParse(Request.QueryString["id"], out joinId);
-        str = "update wan_Join set JoinTitle='" + joinTitle
-            + "',JoinBody='" + joinBody
-            + "',JoinTime=getdate(),Name='" + name
-            + "' where JoinID=" + joinId;
-        Admin_SQL.SQL_Execute(str);
-        Literal1.Text = Admin_SQL.ErrStr("系统提示信息", "修改首页加盟条款成功！", "Errr", true);
     }
 }

@@ -1,4 +1,4 @@
--- Procedures called by the data class Users (006_part/src/Users.cs).
+-- Procedures called by the data class Users (web/Data/Users.cs).
 -- Parameters are in the order the C# caller adds them (the stand-in calls them positionally);
 -- each is the caller's @name with a "p" prefix.
 

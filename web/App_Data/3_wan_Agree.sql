@@ -1,4 +1,4 @@
--- Procedures called by the data class wan_Agree (006_part/src/wan_Agree.cs): the fixed texts.
+-- Procedures called by the data class wan_Agree (web/Data/wan_Agree.cs): the fixed texts.
 -- AgreeID 1 = order agreement, 2 = studio registration terms, 3 = GameOrder page text,
 -- 4 = the bill / advertising text.
 -- Parameters are in the order the C# caller adds them (the stand-in calls them positionally);

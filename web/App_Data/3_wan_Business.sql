@@ -1,4 +1,4 @@
--- Procedures called by the data class wan_Business (006_part/src/wan_Business.cs).
+-- Procedures called by the data class wan_Business (web/Data/wan_Business.cs).
 -- Parameters are in the order the C# caller adds them (the stand-in calls them positionally);
 -- each is the caller's @name with a "p" prefix.
 -- Order lists return one column set (no customer contact data); the single-order procedures

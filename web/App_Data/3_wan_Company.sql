@@ -1,4 +1,4 @@
--- Procedures called by the data class wan_Company (006_part/src/wan_Company.cs).
+-- Procedures called by the data class wan_Company (web/Data/wan_Company.cs).
 -- Parameters are in the order the C# caller adds them (the stand-in calls them positionally);
 -- each is the caller's @name with a "p" prefix.
 -- wan_Company holds one row; the first one (lowest CompanyID) is the one read and written.

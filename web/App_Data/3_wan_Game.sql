@@ -1,4 +1,4 @@
--- Procedures called by the data class wan_Game (006_part/src/wan_Game.cs); Pr_GetPracticeByID is
+-- Procedures called by the data class wan_Game (web/Data/wan_Game.cs); Pr_GetPracticeByID is
 -- also called by wan_Company.GetPracticeName.
 -- Parameters are in the order the C# caller adds them (the stand-in calls them positionally);
 -- each is the caller's @name with a "p" prefix.

@@ -1,4 +1,4 @@
--- Procedures called by the data class wan_Help (006_part/src/wan_Help.cs): help entries and
+-- Procedures called by the data class wan_Help (web/Data/wan_Help.cs): help entries and
 -- work news (wan_MoveMent).
 -- Parameters are in the order the C# caller adds them (the stand-in calls them positionally);
 -- each is the caller's @name with a "p" prefix.

@@ -1,4 +1,4 @@
--- Procedures called by the data class wan_Join (006_part/src/wan_Join.cs): join articles, online
+-- Procedures called by the data class wan_Join (web/Data/wan_Join.cs): join articles, online
 -- payment gateways, payment methods, regions and banks.
 -- Parameters are in the order the C# caller adds them (the stand-in calls them positionally);
 -- each is the caller's @name with a "p" prefix.

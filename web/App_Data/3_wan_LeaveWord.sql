@@ -1,4 +1,4 @@
--- Procedures called by the data class wan_LeaveWord (006_part/src/wan_LeaveWord.cs): the public
+-- Procedures called by the data class wan_LeaveWord (web/Data/wan_LeaveWord.cs): the public
 -- guestbook, plus the five newest work-news items.
 -- Parameters are in the order the C# caller adds them (the stand-in calls them positionally);
 -- each is the caller's @name with a "p" prefix.

@@ -1,4 +1,4 @@
--- Procedures called by the data class wan_Message (006_part/src/wan_Message.cs): quick order
+-- Procedures called by the data class wan_Message (web/Data/wan_Message.cs): quick order
 -- requests ("拍单") left on the home page.
 -- Parameters are in the order the C# caller adds them (the stand-in calls them positionally);
 -- each is the caller's @name with a "p" prefix.

@@ -1,4 +1,4 @@
--- Procedures called by the data class wan_Notice (006_part/src/wan_Notice.cs): site notices,
+-- Procedures called by the data class wan_Notice (web/Data/wan_Notice.cs): site notices,
 -- studio notices and work news.
 -- Parameters are in the order the C# caller adds them (the stand-in calls them positionally);
 -- each is the caller's @name with a "p" prefix.

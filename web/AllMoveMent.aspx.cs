@@ -99,7 +99,7 @@ public partial class AllMoveMent : System.Web.UI.Page
         AdminSite admin=new AdminSite();
         // Text that is not numeric, or a page outside 1..PageCount, leaves the current page
         // unchanged. The grid is still rebound.
-        if (admin.IsNumeric(txtGoPage.Text.ToString()) && txtGoPage.Text.Trim() != "")
+        if (admin.IsNumeric(txtGoPage.Text) && txtGoPage.Text.Trim() != "")
         {
             int pageIndex = int.Parse(txtGoPage.Text.Trim()) - 1;
             if (pageIndex >= 0 && pageIndex < grvMoveMent.PageCount)

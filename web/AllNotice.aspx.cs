@@ -98,7 +98,7 @@ public partial class AllNotice : System.Web.UI.Page
         AdminSite admin = new AdminSite();
         // The input is 1-based. Out-of-range pages leave the index unchanged but still rebind the
         // grid.
-        if (admin.IsNumeric(txtGoPage.Text.ToString()) && txtGoPage.Text.Trim() != "")
+        if (admin.IsNumeric(txtGoPage.Text) && txtGoPage.Text.Trim() != "")
         {
             int PageIndex = int.Parse(txtGoPage.Text.Trim()) - 1;
             if (PageIndex >= 0 && PageIndex < grvMoveMent.PageCount)

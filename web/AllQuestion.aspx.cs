@@ -100,7 +100,7 @@ public partial class AllQuestion : System.Web.UI.Page
     {
         AdminSite admin = new AdminSite();
         // Only a page in 1..PageCount is applied. Other input rebinds the current page unchanged.
-        if (admin.IsNumeric(txtGoPage.Text.ToString()) && txtGoPage.Text.Trim() != "")
+        if (admin.IsNumeric(txtGoPage.Text) && txtGoPage.Text.Trim() != "")
         {
             int pageIndex = int.Parse(txtGoPage.Text.Trim()) - 1;
             if (pageIndex >= 0 && pageIndex < grvMoveMent.PageCount)

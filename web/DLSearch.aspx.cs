@@ -136,19 +136,19 @@ public partial class DLSearch : System.Web.UI.Page
         {
             Session["str"] = "SELECT wan_Practice.PracticeID,wan_Practice.PracticeName,wan_Practice.PracticeQQ,wan_Practice.PracticeSimple,wan_Users.UserID FROM wan_Practice INNER JOIN wan_Users ON wan_Practice.UserID=wan_Users.UserID WHERE PracticeID IN(SELECT PracticeID FROM wan_PGame WHERE GameID='" + int.Parse(nGameID.ToString()) + "') AND wan_Practice.AddressID ='" + int.Parse(nAddress.ToString()) + "'AND wan_Users.State=1";
             admin.GridView_BindPage(Session["str"].ToString(), grvPractice, false, FistPage, PrevPage, NextPage, LastPage, FreePage, GoToPage, SumPage, FenList);
-            litAddress.Text = ddlAddress.SelectedItem.Text.ToString();
+            litAddress.Text = ddlAddress.SelectedItem.Text;
             litCount.Text = grvPractice.Rows.Count.ToString();
-            litGameName.Text = ddlGame.SelectedItem.Text.ToString();
+            litGameName.Text = ddlGame.SelectedItem.Text;
         }
         else
         {
             // Single quotes in the name are doubled so the typed text stays inside the SQL string
             // literal, and the match is on the exact name.
-            Session["str"] = "SELECT wan_Practice.PracticeID,wan_Practice.PracticeName,wan_Practice.PracticeQQ,wan_Practice.PracticeSimple,wan_Users.UserID FROM wan_Practice INNER JOIN wan_Users ON wan_Practice.UserID=wan_Users.UserID WHERE PracticeID IN(SELECT PracticeID FROM wan_PGame WHERE GameID='" + int.Parse(nGameID.ToString()) + "') AND wan_Practice.AddressID ='" + int.Parse(nAddress.ToString()) + "' AND wan_Practice.PracticeName = '" + txtPracticeName.Text.ToString().Replace("'", "''") + "' AND wan_Users.State=1";
+            Session["str"] = "SELECT wan_Practice.PracticeID,wan_Practice.PracticeName,wan_Practice.PracticeQQ,wan_Practice.PracticeSimple,wan_Users.UserID FROM wan_Practice INNER JOIN wan_Users ON wan_Practice.UserID=wan_Users.UserID WHERE PracticeID IN(SELECT PracticeID FROM wan_PGame WHERE GameID='" + int.Parse(nGameID.ToString()) + "') AND wan_Practice.AddressID ='" + int.Parse(nAddress.ToString()) + "' AND wan_Practice.PracticeName = '" + txtPracticeName.Text.Replace("'", "''") + "' AND wan_Users.State=1";
             admin.GridView_BindPage(Session["str"].ToString(), grvPractice, false, FistPage, PrevPage, NextPage, LastPage, FreePage, GoToPage, SumPage, FenList);
-            litAddress.Text = ddlAddress.SelectedItem.Text.ToString();
+            litAddress.Text = ddlAddress.SelectedItem.Text;
             litCount.Text = grvPractice.Rows.Count.ToString();
-            litGameName.Text = ddlGame.SelectedItem.Text.ToString();
+            litGameName.Text = ddlGame.SelectedItem.Text;
         }
 
 
@@ -259,13 +259,13 @@ public partial class DLSearch : System.Web.UI.Page
         int page = 0;
         // Non-numeric input goes to page 1. In-range numbers are 1-based and converted to a
         // 0-based PageIndex below.
-        if (!admin.IsNumeric(FreePage.Text.ToString()))
+        if (!admin.IsNumeric(FreePage.Text))
         {
             page = 1;
         }
         else
         {
-            page = int.Parse(FreePage.Text.ToString());
+            page = int.Parse(FreePage.Text);
         }
         // Clamps to 1..PageCount. For example, 9 with 4 pages goes to page 4. With 0 pages the
         // value becomes 0, so PageIndex is -1.

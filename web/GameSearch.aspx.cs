@@ -121,7 +121,7 @@ public partial class GameSearch : System.Web.UI.Page
     {
         if (txtQQ.Text != "")
         {
-            Session["str"] = "SELECT wan_Business.BusinessID,wan_Business.GameID,wan_Business.DelayTime,wan_Business.GameStart,wan_Business.GameMessage,wan_Business.GameTask,wan_Business.State,wan_Game.GameName,wan_Business.PracticeName,wan_Business.ShengHe,wan_Business.CreateTime FROM wan_Business INNER JOIN wan_Game ON wan_Game.GameID=wan_Business.GameID WHERE wan_Business.QQ='" + txtQQ.Text.ToString().Replace("'", "''") + "'"+" AND wan_Business.ShengHe=1";
+            Session["str"] = "SELECT wan_Business.BusinessID,wan_Business.GameID,wan_Business.DelayTime,wan_Business.GameStart,wan_Business.GameMessage,wan_Business.GameTask,wan_Business.State,wan_Game.GameName,wan_Business.PracticeName,wan_Business.ShengHe,wan_Business.CreateTime FROM wan_Business INNER JOIN wan_Game ON wan_Game.GameID=wan_Business.GameID WHERE wan_Business.QQ='" + txtQQ.Text.Replace("'", "''") + "'"+" AND wan_Business.ShengHe=1";
             admin.GridView_BindPage(Session["str"].ToString(), grdProgress, false, FistPage, PrevPage, NextPage, LastPage, FreePage, GoToPage, SumPage, FenList);
             // The box is cleared after the search, but the query stays in session for paging.
             txtQQ.Text = "";
@@ -223,13 +223,13 @@ public partial class GameSearch : System.Web.UI.Page
     protected void GoToPage_Click(object sender, EventArgs e)
     {
         int n;
-        if (!admin.IsNumeric(FreePage.Text.ToString()))
+        if (!admin.IsNumeric(FreePage.Text))
         {
             n = 1;
         }
         else
         {
-            n = int.Parse(FreePage.Text.ToString());
+            n = int.Parse(FreePage.Text);
         }
         // The page number is clamped to 1..PageCount and then converted to a zero-based index. For
         // example, 9 with 4 pages goes to page 4, index 3.

@@ -134,7 +134,7 @@ public partial class DLSearch : System.Web.UI.Page
         nAddress = int.Parse(ddlAddress.SelectedValue);
         if (txtPracticeName.Text == "")
         {
-            Session["str"] = "SELECT wan_Practice.PracticeID,wan_Practice.PracticeName,wan_Practice.PracticeQQ,wan_Practice.PracticeSimple,wan_Users.UserID FROM wan_Practice INNER JOIN wan_Users ON wan_Practice.UserID=wan_Users.UserID WHERE PracticeID IN(SELECT PracticeID FROM wan_PGame WHERE GameID='" + int.Parse(nGameID.ToString()) + "') AND wan_Practice.AddressID ='" + int.Parse(nAddress.ToString()) + "'AND wan_Users.State=1";
+            Session["str"] = "SELECT wan_Practice.PracticeID,wan_Practice.PracticeName,wan_Practice.PracticeQQ,wan_Practice.PracticeSimple,wan_Users.UserID FROM wan_Practice INNER JOIN wan_Users ON wan_Practice.UserID=wan_Users.UserID WHERE PracticeID IN(SELECT PracticeID FROM wan_PGame WHERE GameID='" + nGameID + "') AND wan_Practice.AddressID ='" + nAddress + "'AND wan_Users.State=1";
             admin.GridView_BindPage(Session["str"].ToString(), grvPractice, false, FistPage, PrevPage, NextPage, LastPage, FreePage, GoToPage, SumPage, FenList);
             litAddress.Text = ddlAddress.SelectedItem.Text;
             litCount.Text = grvPractice.Rows.Count.ToString();
@@ -144,7 +144,7 @@ public partial class DLSearch : System.Web.UI.Page
         {
             // Single quotes in the name are doubled so the typed text stays inside the SQL string
             // literal, and the match is on the exact name.
-            Session["str"] = "SELECT wan_Practice.PracticeID,wan_Practice.PracticeName,wan_Practice.PracticeQQ,wan_Practice.PracticeSimple,wan_Users.UserID FROM wan_Practice INNER JOIN wan_Users ON wan_Practice.UserID=wan_Users.UserID WHERE PracticeID IN(SELECT PracticeID FROM wan_PGame WHERE GameID='" + int.Parse(nGameID.ToString()) + "') AND wan_Practice.AddressID ='" + int.Parse(nAddress.ToString()) + "' AND wan_Practice.PracticeName = '" + txtPracticeName.Text.Replace("'", "''") + "' AND wan_Users.State=1";
+            Session["str"] = "SELECT wan_Practice.PracticeID,wan_Practice.PracticeName,wan_Practice.PracticeQQ,wan_Practice.PracticeSimple,wan_Users.UserID FROM wan_Practice INNER JOIN wan_Users ON wan_Practice.UserID=wan_Users.UserID WHERE PracticeID IN(SELECT PracticeID FROM wan_PGame WHERE GameID='" + nGameID + "') AND wan_Practice.AddressID ='" + nAddress + "' AND wan_Practice.PracticeName = '" + txtPracticeName.Text.Replace("'", "''") + "' AND wan_Users.State=1";
             admin.GridView_BindPage(Session["str"].ToString(), grvPractice, false, FistPage, PrevPage, NextPage, LastPage, FreePage, GoToPage, SumPage, FenList);
             litAddress.Text = ddlAddress.SelectedItem.Text;
             litCount.Text = grvPractice.Rows.Count.ToString();

@@ -289,7 +289,7 @@ public partial class GameSearch : System.Web.UI.Page
             // Days truncates toward zero, so 2 days 20 hours shows 2. Anything less than one day
             // overdue also gives 0 and still shows "剩余0天". This overwrites the "---" set for
             // finished orders while their end time is still ahead.
-            if (Convert.ToInt32(span.Days.ToString()) >= 0)
+            if (span.Days >= 0)
             {
                 litTime.Text = "剩余" + span.Days.ToString() + "天";
             }

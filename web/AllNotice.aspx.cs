@@ -14,7 +14,7 @@ public partial class AllNotice : System.Web.UI.Page
     {
         if (!Page.IsPostBack)
         {
-            BindMoveMent();
+            BindNotice();
         }
     }
 
@@ -22,15 +22,15 @@ public partial class AllNotice : System.Web.UI.Page
     /// Loads every notice into a DataTable so the GridView can page it in memory. It also resets
     /// the page box to the current 1-based page.
     /// </summary>
-    private void BindMoveMent()
+    private void BindNotice()
     {
-        wan_Notice MoveMentAdmin = new wan_Notice();
+        wan_Notice noticeAdmin = new wan_Notice();
 
-        SqlDataReader MoveMentReader = MoveMentAdmin.GetNoticeAll();
+        SqlDataReader noticeReader = noticeAdmin.GetNoticeAll();
 
-        DataTable MoveMentTable = SQLHelper.ConvertdrTodt(MoveMentReader);
+        DataTable noticeTable = SQLHelper.ConvertdrTodt(noticeReader);
 
-        grvMoveMent.DataSource = MoveMentTable.DefaultView;
+        grvMoveMent.DataSource = noticeTable.DefaultView;
         grvMoveMent.DataBind();
 
         ShowStatsPage();
@@ -70,7 +70,7 @@ public partial class AllNotice : System.Web.UI.Page
                 grvMoveMent.PageIndex = Convert.ToInt32(strCommandArg);
                 break;
         }
-        this.BindMoveMent();
+        this.BindNotice();
     }
     private void ShowStatsPage()
     {
@@ -104,7 +104,7 @@ public partial class AllNotice : System.Web.UI.Page
             if (PageIndex >= 0 && PageIndex < grvMoveMent.PageCount)
                 grvMoveMent.PageIndex = PageIndex;
         }
-        BindMoveMent();
+        BindNotice();
 
     }
 

@@ -16,15 +16,15 @@ public partial class AllQuestion : System.Web.UI.Page
     {
         if (!Page.IsPostBack)
         {
-            BindMoveMent();
+            BindQuestion();
         }
     }
 
     /// <summary>
-    /// Despite its name, this binds the help questions from GetHelp. The list is reloaded on every
+    /// Binds the help questions from GetHelp. The list is reloaded on every
     /// bind because the grid keeps no data.
     /// </summary>
-    private void BindMoveMent()
+    private void BindQuestion()
     {
         wan_Help help = new wan_Help();
         System.Data.SqlClient.SqlDataReader dr = help.GetHelp();
@@ -68,7 +68,7 @@ public partial class AllQuestion : System.Web.UI.Page
                 grvMoveMent.PageIndex = Convert.ToInt32(arg);
                 break;
         }
-        BindMoveMent();
+        BindQuestion();
     }
     /// <summary>
     /// 显示分页控件及当前状态
@@ -108,7 +108,7 @@ public partial class AllQuestion : System.Web.UI.Page
                 grvMoveMent.PageIndex = pageIndex;
             }
         }
-        BindMoveMent();
+        BindQuestion();
     }
     /// <summary>
     /// Shortens titles to 20 characters plus "...". A null argument throws.

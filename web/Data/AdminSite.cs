@@ -26,7 +26,7 @@ public class AdminSite
         //判断连接数据库的状况是否关闭
         //如果关闭，则打开数据库 
 
-        if (conn.State == 0)
+        if (conn.State == ConnectionState.Closed)
         {//State属性为关闭状态，注意状态0，1分别是关闭和打开
             this.conn.Open();
         }

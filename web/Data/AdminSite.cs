@@ -300,13 +300,12 @@ public class AdminSite
     {
         // Only <, > and the single quote are removed; every other character is left unchanged.
         String FiltExists = "<,>,'";
-        String FiltCollect = FiltExists;
-        String[] FiltCollectExists = FiltCollect.Split(',');
+        String[] FiltCollectExists = FiltExists.Split(',');
         for (int i = 0; i < FiltCollectExists.GetLength(0); i++)
         {
 
             // An empty input string passes through unchanged; a null input throws at Replace.
-            str = str.Replace(FiltCollectExists[i].ToString(), "");
+            str = str.Replace(FiltCollectExists[i], "");
         }
         return str;
     }

@@ -402,11 +402,11 @@ public class AdminSite
         {
             // Every row must contain both controls under these ids; a missing one makes
             // FindControl return null and the cast or access throws.
-            CheckBox pice = (CheckBox)GridName.Rows[i].FindControl(CheckName);
-            LinkButton ID = (LinkButton)GridName.Rows[i].FindControl(LinkName);
-            if (pice.Checked == true)
+            CheckBox check = (CheckBox)GridName.Rows[i].FindControl(CheckName);
+            LinkButton link = (LinkButton)GridName.Rows[i].FindControl(LinkName);
+            if (check.Checked == true)
             {
-                DelRecord.Append(ID.CommandArgument.ToString());
+                DelRecord.Append(link.CommandArgument);
                 DelRecord.Append(",");
             }
         }

@@ -424,9 +424,9 @@ public class AdminSite
     {
         Data_Open();
         // Throws when the session has no RoleID entry.
-        string Rold_ID = HttpContext.Current.Session["RoleID"].ToString();
+        string Role_ID = HttpContext.Current.Session["RoleID"].ToString();
         string SQLRoleNo = "select RoleNo from wan_Role where RoleID=@RoleID";
-        SqlDataReader Data_Reader = this.Data_Reader(SQLRoleNo, "@RoleID", Rold_ID.ToString());
+        SqlDataReader Data_Reader = this.Data_Reader(SQLRoleNo, "@RoleID", Role_ID);
         if (Data_Reader.Read())
         {
             string RecordNo = Data_Reader[0].ToString();

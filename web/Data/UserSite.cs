@@ -59,11 +59,11 @@ public class UserSite
     /// </summary>
     public string GetUser()
     {
-        string cookieUserID = LoginName();
+        string loginName = LoginName();
         string userName = "您还没有登录";
-        if (cookieUserID != null)
+        if (loginName != null)
         {
-            userName = cookieUserID.Trim();
+            userName = loginName.Trim();
         }
         return userName;
     }

@@ -104,8 +104,7 @@ public class UserSite
     #region FF_String
     public string FF_String()
     {
-        string a = "<,>,'";
-        return a;
+        return "<,>,'";
     }
     #endregion
 

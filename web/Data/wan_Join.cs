@@ -305,9 +305,8 @@ public class wan_Join
         conn.Open();
         // Lists only rows with IsDisabled=1 and returns name, detail and Url in that order.
         string sql = "SELECT PayMentName,PayMentDetail,Url FROM wan_PayMent WHERE IsDisabled=1";
-        SqlCommand mymd = new SqlCommand(sql, conn);
-        SqlDataReader dr = mymd.ExecuteReader(CommandBehavior.CloseConnection);
-        return dr;
+        SqlCommand cmd = new SqlCommand(sql, conn);
+        return cmd.ExecuteReader(CommandBehavior.CloseConnection);
 
 
 

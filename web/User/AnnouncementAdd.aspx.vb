@@ -36,44 +36,44 @@ Partial Class User_AnnouncementAdd
         Dim Connection As New SqlConnection(ConfigurationManager.ConnectionStrings("SQLCONNECTIONSTRING").ToString)
         If Connection.State = 0 Then Connection.Open()
         cmd.Connection = Connection
-        Dim Char_a, Char_b As String
-        Char_b = Title.Text.Trim
-        Char_a = xinxi.Text.Trim
+        Dim NoticeBody, NoticeTitle As String
+        NoticeTitle = Title.Text.Trim
+        NoticeBody = xinxi.Text.Trim
 
-        If Len(Char_a) < 21 Then
+        If Len(NoticeBody) < 21 Then
             Response.Write("<script language='javascript'>alert('公告正文至少10个汉字，请重新输入！')</script>")
         Else
 
             Dim filterchar As String = "<,>,'"
-            Dim str1 As Integer
+            Dim i As Integer
             Dim Str_arr As Object = Split(filterchar, ",")
-            For str1 = LBound(Str_arr) To UBound(Str_arr)
-                Char_b = Replace(Char_b, Str_arr(str1), "")
+            For i = LBound(Str_arr) To UBound(Str_arr)
+                NoticeTitle = Replace(NoticeTitle, Str_arr(i), "")
             Next
 
-            Dim idd As String
+            Dim UserID As String
             cmd.CommandText = "select UserID from wan_Users where UserName=@UserName"
             cmd.Parameters.Clear()
             cmd.Parameters.AddWithValue("@UserName", User_Cookie.GetUser().Trim)
             reader = cmd.ExecuteReader()
             reader.Read()
-            idd = reader(0).ToString
+            UserID = reader(0).ToString
             reader.Close()
             cmd.Parameters.Clear()
 
             Dim sqltext, stype As String
             If gonggao.Text = "修改公告" Then
                 sqltext = "update wan_PrNotice set NoticeTitle=@NoticeTitle,NoticeBody=@NoticeBody where NoticeID=@NoticeID and UserID=@UserID"
-                cmd.Parameters.AddWithValue("@NoticeTitle", Char_b)
-                cmd.Parameters.AddWithValue("@NoticeBody", Char_a)
+                cmd.Parameters.AddWithValue("@NoticeTitle", NoticeTitle)
+                cmd.Parameters.AddWithValue("@NoticeBody", NoticeBody)
                 cmd.Parameters.AddWithValue("@NoticeID", Request.QueryString("id").ToString)
-                cmd.Parameters.AddWithValue("@UserID", idd)
+                cmd.Parameters.AddWithValue("@UserID", UserID)
                 stype = "UserErr.aspx?id=9"
             ElseIf gonggao.Text = "发布公告" Then
                 sqltext = "insert wan_PrNotice (NoticeTitle,NoticeBody,UserID) values (@NoticeTitle,@NoticeBody,@UserID)"
-                cmd.Parameters.AddWithValue("@NoticeTitle", Char_b)
-                cmd.Parameters.AddWithValue("@NoticeBody", Char_a)
-                cmd.Parameters.AddWithValue("@UserID", idd)
+                cmd.Parameters.AddWithValue("@NoticeTitle", NoticeTitle)
+                cmd.Parameters.AddWithValue("@NoticeBody", NoticeBody)
+                cmd.Parameters.AddWithValue("@UserID", UserID)
                 stype = "UserErr.aspx?id=8"
             End If
             cmd.CommandText = sqltext

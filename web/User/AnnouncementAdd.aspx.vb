@@ -16,7 +16,7 @@ Partial Class User_AnnouncementAdd
             Dim id As String = Request.QueryString("id")
             If Trim(id) <> "" Then
                 Dim Connection As New SqlConnection(ConfigurationManager.ConnectionStrings("SQLCONNECTIONSTRING").ToString)
-                If Connection.State = 0 Then Connection.Open()
+                If Connection.State = ConnectionState.Closed Then Connection.Open()
                 cmd.CommandText = "select NoticeTitle,NoticeBody from wan_PrNotice where NoticeID=@NoticeID"
                 cmd.Parameters.AddWithValue("@NoticeID", id)
                 cmd.Connection = Connection
@@ -26,7 +26,7 @@ Partial Class User_AnnouncementAdd
                 xinxi.Text = reader(1).ToString
                 gonggao.Text = "修改公告"
                 reader.Close()
-                If Connection.State = 1 Then Connection.Close()
+                If Connection.State = ConnectionState.Open Then Connection.Close()
             End If
         End If
     End Sub
@@ -34,7 +34,7 @@ Partial Class User_AnnouncementAdd
     Protected Sub gonggao_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles gonggao.Click
         '过滤特殊字符
         Dim Connection As New SqlConnection(ConfigurationManager.ConnectionStrings("SQLCONNECTIONSTRING").ToString)
-        If Connection.State = 0 Then Connection.Open()
+        If Connection.State = ConnectionState.Closed Then Connection.Open()
         cmd.Connection = Connection
         Dim NoticeBody, NoticeTitle As String
         NoticeTitle = Title.Text.Trim
@@ -78,7 +78,7 @@ Partial Class User_AnnouncementAdd
             End If
             cmd.CommandText = sqltext
             cmd.ExecuteNonQuery()
-            If Connection.State = 1 Then Connection.Close()
+            If Connection.State = ConnectionState.Open Then Connection.Close()
             Response.Redirect(stype)
 
         End If

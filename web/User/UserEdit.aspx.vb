@@ -64,7 +64,7 @@ Partial Public Class User_UserEdit
         Dim Str As String = "<,>,'"
         Dim Arr As Object = Split(Str, ",")
         Dim i As Integer
-        Dim ERRSTR1, UserPws, UserOldPws, Practice_ID, Practice_Tel, Practice_Simple, Practice_Adress, Practice_Qq, Practice_Mobile, Practice_Intro, Practice_Email, Practice_Url As String
+        Dim PlainPws, UserPws, UserOldPws, Practice_ID, Practice_Tel, Practice_Simple, Practice_Adress, Practice_Qq, Practice_Mobile, Practice_Intro, Practice_Email, Practice_Url As String
         ' Replace gives Nothing for an empty field: & "" keeps it "" for the NOT NULL profile columns.
         ' Each pass filters the result of the one before, so every character in Str is removed. The
         ' passwords (hashed, and typed unfiltered at login) and the intro (the rich-text editor's HTML)
@@ -114,11 +114,11 @@ Partial Public Class User_UserEdit
                 filename &= Right(userup.PostedFile.FileName, Len(userup.PostedFile.FileName) - InStrRev(userup.PostedFile.FileName, ".") + 1)
                 Practice_Url = "\Picture\x_" & filename
 
-                Dim strx As String = Server.MapPath("../Picture/x_") & filename
+                Dim thumbnailPath As String = Server.MapPath("../Picture/x_") & filename
                 filename = Server.MapPath("../Picture/") & filename
                 Response.Write(filename)
                 userup.PostedFile.SaveAs(filename)
-                MakeThumbnail(filename, strx, 340, 340)
+                MakeThumbnail(filename, thumbnailPath, 340, 340)
                 System.IO.File.Delete(filename)
             End If
         End If
@@ -132,7 +132,7 @@ Partial Public Class User_UserEdit
         End If
         cmd.Connection = Atn
         If UserOldPws <> "" Then
-            ERRSTR1 = UserPws
+            PlainPws = UserPws
             Dim users As New Users
             UserOldPws = users.Encrypt(UserOldPws)
             UserPws = users.Encrypt(UserPws)
@@ -159,7 +159,7 @@ Partial Public Class User_UserEdit
                 cmd.Parameters.AddWithValue("@PracticeEmail", Practice_Email)
                 cmd.Parameters.AddWithValue("@PracticeUrl", Practice_Url)
                 cmd.ExecuteNonQuery()
-                Session("mm") = ERRSTR1
+                Session("mm") = PlainPws
                 Response.Redirect("UserErr.aspx?id=2", False)
             Else
                 Response.Redirect("UserErr.aspx?id=1", False)

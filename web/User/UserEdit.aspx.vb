@@ -68,7 +68,7 @@ Partial Public Class User_UserEdit
         ' Replace gives Nothing for an empty field: & "" keeps it "" for the NOT NULL profile columns.
         ' Each pass filters the result of the one before, so every character in Str is removed. The
         ' passwords (hashed, and typed unfiltered at login) and the intro (the rich-text editor's HTML)
-        ' keep their angle brackets and lose only the quote, as before.
+        ' keep their angle brackets and lose only the quote.
         Practice_ID = userid.Text.Trim : Practice_Adress = szqy.SelectedValue.Trim
         Practice_Simple = dlbjs.Text.Trim : Practice_Qq = oicq.Text.Trim : Practice_Tel = dianhua.Text.Trim
         Practice_Mobile = shouji.Text.Trim : Practice_Email = youjian.Text.Trim : Practice_Url = uptu.Text.Trim

@@ -41,7 +41,7 @@ Partial Class User_UserManageShow
                 End If
 
                 If CInt(reader("ToWho").ToString) = 1 Then
-                    NickName.Text = User_Cookie.GetUser().ToString
+                    NickName.Text = User_Cookie.GetUser()
                 Else
                     str = "select CompanyName from wan_Company"
 
@@ -51,7 +51,6 @@ Partial Class User_UserManageShow
                     Dim adapter1 As New SqlDataAdapter(selectSQL1, connection1)
                     adapter1.SelectCommand.Parameters.AddWithValue("@UserID", reader("UserID").ToString)
                     Dim ds1 As DataSet = New DataSet()
-                    Dim tb1 As New Table()
 
                     adapter1.Fill(ds1, "table")
                     NickName.Text = ds1.Tables("table").Rows(0).Item(0).ToString

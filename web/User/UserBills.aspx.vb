@@ -96,7 +96,7 @@ Partial Public Class User_UserBills
             cmd.Connection = DataConn
             cmd.CommandText = comStr
             cmd.Parameters.AddWithValue("@id", e.CommandArgument.ToString)
-            cmd.Parameters.AddWithValue("@user", Convert.ToString(User_Cookie.GetUser))
+            cmd.Parameters.AddWithValue("@user", User_Cookie.GetUser)
             If DataConn.State = ConnectionState.Closed Then DataConn.Open()
             cmd.ExecuteNonQuery()
             If DataConn.State = ConnectionState.Open Then DataConn.Close()

@@ -189,13 +189,13 @@ Partial Public Class User_UserBills
 
     Public Sub GridViewData(ByVal str As String)
         Dim DataConn As New SqlConnection(System.Configuration.ConfigurationManager.ConnectionStrings("SQLCONNECTIONSTRING").ToString)
-        Dim DataCmd As New SqlDataAdapter(str, DataConn)
+        Dim DataAdp As New SqlDataAdapter(str, DataConn)
         ' Both parameters are always supplied, so one method serves all three query texts.
-        DataCmd.SelectCommand.Parameters.AddWithValue("@user", Convert.ToString(Session("CommandUser")))
-        DataCmd.SelectCommand.Parameters.AddWithValue("@value", Convert.ToString(Session("CommandValue")))
+        DataAdp.SelectCommand.Parameters.AddWithValue("@user", Convert.ToString(Session("CommandUser")))
+        DataAdp.SelectCommand.Parameters.AddWithValue("@value", Convert.ToString(Session("CommandValue")))
         Dim DataSet As New DataSet
 
-        DataCmd.Fill(DataSet, "table")
+        DataAdp.Fill(DataSet, "table")
         GridView1.DataSource = DataSet.Tables("table")
 
         GridView1.DataBind()

@@ -42,8 +42,8 @@ Partial Public Class User_GameDataSum
 
         ' Header, footer and separator rows carry no data record and are skipped.
         If e.Item.ItemType = ListItemType.AlternatingItem Or e.Item.ItemType = ListItemType.Item Then
-            Dim wid As New Literal
-            Dim bi As New Label
+            Dim wid As Literal
+            Dim bi As Label
             bi = DirectCast(e.Item.FindControl("bi"), Label)
             wid = DirectCast(e.Item.FindControl("Wid"), Literal)
             ' Binding to a data reader makes each DataItem a DbDataRecord.

@@ -106,7 +106,7 @@ Partial Public Class User_UserBills
     End Sub
 
     Protected Sub Button1_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Button1.Click
-        Dim hid As New HiddenField
+        Dim hid As HiddenField
         ' The chosen date is read from the hidden field "hidd" inside the Datex1 control.
         hid = DirectCast(Datex1.FindControl("hidd"), HiddenField)
         Dim zhizhi As String = hid.Value.Trim

@@ -127,15 +127,14 @@ Partial Class User_UserManage
     Protected Sub GridView1_RowDataBound(ByVal sender As Object, ByVal e As GridViewRowEventArgs) Handles GridView1.RowDataBound
         If e.Row.RowType = DataControlRowType.DataRow Then
             Dim drv As DataRowView = CType(e.Row.DataItem, DataRowView)
-            Dim state As Image = New Image()
+            Dim state As Image
             state = CType(e.Row.FindControl("Reader"), Image)
-            Dim HF As Label = New Label
+            Dim HF As Label
             HF = CType(e.Row.FindControl("ReManager"), Label)
             Dim Emlconn As New SqlConnection(ConfigurationManager.ConnectionStrings("SQLCONNECTIONSTRING").ToString)
             Dim cmd As New SqlCommand()
 
             Dim FaRen As Literal
-            FaRen = New Literal
             FaRen = CType(e.Row.FindControl("fajianren"), Literal)
             cmd.Connection = Emlconn
             If Emlconn.State = ConnectionState.Closed Then

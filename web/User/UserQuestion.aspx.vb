@@ -24,8 +24,8 @@ Partial Class User_UserQuestion
 
     Protected Sub GridView1_RowDataBound(ByVal sender As Object, ByVal e As GridViewRowEventArgs) Handles GridView1.RowDataBound
         If e.Row.RowType = DataControlRowType.DataRow Then
-            Dim title As New Label
-            Dim xbody As New Label
+            Dim title As Label
+            Dim xbody As Label
             ' The row template must hold Labels with IDs title and xbody. Otherwise these are
             ' Nothing and setting Text throws.
             title = e.Row.FindControl("title")

@@ -197,7 +197,7 @@ public partial class Admin_dd : System.Web.UI.Page
     {
         if (txtPracticeName.Text != "")
         {
-            Session["str"] = "SELECT wan_Business.BusinessID,wan_Business.GameID,wan_Business.GameMessage,wan_Business.GameTask,wan_Business.State,wan_Game.GameName,wan_Business.PracticeName,wan_Business.ShengHe,wan_Business.CreateTime FROM wan_Business INNER JOIN wan_Game ON wan_Game.GameID=wan_Business.GameID WHERE wan_Business.PracticeName='" + txtPracticeName.Text.ToString().Replace("'", "''") + "'";      //数据库交互语句
+            Session["str"] = "SELECT wan_Business.BusinessID,wan_Business.GameID,wan_Business.GameMessage,wan_Business.GameTask,wan_Business.State,wan_Game.GameName,wan_Business.PracticeName,wan_Business.ShengHe,wan_Business.CreateTime FROM wan_Business INNER JOIN wan_Game ON wan_Game.GameID=wan_Business.GameID WHERE wan_Business.PracticeName='" + txtPracticeName.Text.Replace("'", "''") + "'";      //数据库交互语句
             Admin_SQL.GridView_BindPage(Session["str"].ToString(), grvOrder, false, FistPage, PrevPage, NextPage, LastPage, FreePage, GoToPage, SumPage, FenList);
         }
         txtPracticeName.Text = "";
@@ -236,13 +236,13 @@ public partial class Admin_dd : System.Web.UI.Page
     protected void GoToPage_Click(object sender, EventArgs e)
     {
         int int4Page = 0;
-        if (!Admin_SQL.IsNumeric(FreePage.Text.ToString()))
+        if (!Admin_SQL.IsNumeric(FreePage.Text))
         {
             int4Page = 1;
         }
         else
         {
-            int4Page = int.Parse(FreePage.Text.ToString());
+            int4Page = int.Parse(FreePage.Text);
         }
         //检测GO栏输入值是否安全
         if (int4Page < 1)

@@ -72,10 +72,10 @@ public partial class Admin_dlb : System.Web.UI.Page
     protected void GoToPage_Click(object sender, EventArgs e)
     {
         int i = 0;
-        if (!Admin_SQL.IsNumeric(FreePage.Text.ToString()))
+        if (!Admin_SQL.IsNumeric(FreePage.Text))
         { i = 1; }
         else
-        { i = int.Parse(FreePage.Text.ToString());  }
+        { i = int.Parse(FreePage.Text);  }
         if (i < 1)
         { i = 1; }
         else if (i > GridView1.PageCount)
@@ -122,8 +122,8 @@ public partial class Admin_dlb : System.Web.UI.Page
     //查询按钮
     protected void ChaXun_Click(object sender, EventArgs e)
     {
-        string xuanze = XChoose.SelectedValue.ToString();
-        string guanjian = Admin_SQL.FiltChar(GuanJianZi.Text.ToString().Trim());
+        string xuanze = XChoose.SelectedValue;
+        string guanjian = Admin_SQL.FiltChar(GuanJianZi.Text.Trim());
         switch (int.Parse(xuanze))
         {
             case 1:
@@ -273,8 +273,8 @@ public partial class Admin_dlb : System.Web.UI.Page
     #region 群发信息
     protected void Send_Click(object sender, EventArgs e)
     {
-        string titleStr = Admin_SQL.FiltChar(biaoti.Text.ToString().Trim());
-        string textStr = Admin_SQL.FiltChar(zhengwen.Text.ToString().Trim());
+        string titleStr = Admin_SQL.FiltChar(biaoti.Text.Trim());
+        string textStr = Admin_SQL.FiltChar(zhengwen.Text.Trim());
         StringBuilder liststr_Select = new StringBuilder();
         liststr_Select = Admin_SQL.SumRecordID(GridView1, "xuanze", "KanZiLiao");
 

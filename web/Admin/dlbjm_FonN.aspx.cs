@@ -31,7 +31,7 @@ public partial class Admin_dlbjm_FonN : System.Web.UI.Page
             {
                 TianJiaFree = (TextBox)Repeater1.Items[R_Sum].FindControl("dianhua");
                 LinkButton1 = (LinkButton)Repeater1.Items[R_Sum].FindControl("Edit");
-                str = "update wan_Company set CompanyPhone='" + Admin_SQL.FiltChar(TianJiaFree.Text.ToString()) + "' where CompanyID=" + LinkButton1.CommandArgument.ToString();
+                str = "update wan_Company set CompanyPhone='" + Admin_SQL.FiltChar(TianJiaFree.Text) + "' where CompanyID=" + LinkButton1.CommandArgument.ToString();
                 Admin_SQL.SQL_Execute(str);
             }
             Literal1.Text = Admin_SQL.ErrStr("系统提示信息", "批量电话修改成功！", "Errr",false);

@@ -53,7 +53,7 @@ public partial class Admin_dlbjm_LogN : System.Web.UI.Page
     #region 数据操作
     protected void queding_Click(object sender, EventArgs e)
     {
-        string T = Admin_SQL.FiltChar(title.Text.ToString());
+        string T = Admin_SQL.FiltChar(title.Text);
         string ZW = zhengwen.Text.ToString().Replace("'", "''");
         string N = Admin_SQL.GetName(Session["UserID"].ToString());      
         str = "update wan_Agree set Intro='" + T + "',AgreeBody='" + ZW + "',Name='" + N + "',AgreeTime=getdate() where AgreeID=" + int.Parse(Request.QueryString["id"].ToString()).ToString();

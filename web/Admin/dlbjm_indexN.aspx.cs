@@ -59,7 +59,7 @@ public class Admin_dlbjm_indexN : Page, IRequiresSessionState {
     }
 
     protected void queding_Click(object sender, EventArgs e) {
-        string joinTitle = Admin_SQL.FiltChar(title.Text.ToString());
+        string joinTitle = Admin_SQL.FiltChar(title.Text);
         string joinBody = zhengwen.Text.ToString().Replace("'", "''");
         string name = Admin_SQL.GetName(Session["UserID"].ToString()).Replace("'", "''");
         int joinId;

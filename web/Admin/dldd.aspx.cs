@@ -85,13 +85,13 @@ public partial class Admin_dldd : System.Web.UI.Page
     protected void GoToPage_Click(object sender, EventArgs e)
     {
         int gotopage = 0;
-        if (!Admin_SQL.IsNumeric(FreePage.Text.ToString()))
+        if (!Admin_SQL.IsNumeric(FreePage.Text))
         {
             gotopage = 1;
         }
         else
         {
-            gotopage = int.Parse(FreePage.Text.ToString());
+            gotopage = int.Parse(FreePage.Text);
         }
         if (gotopage < 1)
             gotopage = 1;
@@ -251,8 +251,8 @@ public partial class Admin_dldd : System.Web.UI.Page
 
     protected void ChaXun_Click(object sender, EventArgs e)
     {
-        string xuanze = XChoose.SelectedValue.ToString();
-        string GuanJian = Admin_SQL.FiltChar(GuanJianZi.Text.ToString().Trim());//接收跟参数并过滤危险的字符
+        string xuanze = XChoose.SelectedValue;
+        string GuanJian = Admin_SQL.FiltChar(GuanJianZi.Text.Trim());//接收跟参数并过滤危险的字符
         int GuanJianID;
         int.TryParse(GuanJian, out GuanJianID);
 
@@ -278,13 +278,13 @@ public partial class Admin_dldd : System.Web.UI.Page
     protected void jisuandingdan_Click(object sender, EventArgs e)
     {
         AdminSite mm = new AdminSite();
-        string DDID = Admin_SQL.FiltChar(this.DDID.Value.Trim().ToString());
+        string DDID = Admin_SQL.FiltChar(this.DDID.Value.Trim());
         int nDDID;
         int.TryParse(DDID, out nDDID);
         DDID = nDDID.ToString();
-        string BankID = Admin_SQL.FiltChar(FangShi.SelectedValue.ToString());
-        string Jine = Admin_SQL.FiltChar(JinE.Text.Trim().ToString()).Replace("'", "''");
-        string RiQiQi = Admin_SQL.FiltChar(RiQi.Text.Trim().ToString()).Replace("'", "''");
+        string BankID = Admin_SQL.FiltChar(FangShi.SelectedValue);
+        string Jine = Admin_SQL.FiltChar(JinE.Text.Trim()).Replace("'", "''");
+        string RiQiQi = Admin_SQL.FiltChar(RiQi.Text.Trim()).Replace("'", "''");
 
         //先记汇款，记成功后才把订单设置为已结算
         str = "select PracticeName from wan_Business where BusinessID=" + DDID.ToString();

@@ -39,8 +39,8 @@ public partial class Admin_dlhk : System.Web.UI.Page
     }
     protected void ChaXun_Click(object sender, EventArgs e)
     {
-        string choose = XChoose.SelectedValue.ToString();
-        string keyword = Admin_SQL.FiltChar(GuanJianZi.Text.ToString().Trim());
+        string choose = XChoose.SelectedValue;
+        string keyword = Admin_SQL.FiltChar(GuanJianZi.Text.Trim());
         long number = 0;
         // Any choice other than 1 to 3 leaves the previous query in session, and the list is
         // rebound with it.
@@ -150,13 +150,13 @@ public partial class Admin_dlhk : System.Web.UI.Page
     protected void GoToPage_Click(object sender, EventArgs e)
     {
         int page = 0;
-        if (!(Admin_SQL.IsNumeric(FreePage.Text.ToString())))
+        if (!(Admin_SQL.IsNumeric(FreePage.Text)))
         {
             page = 1;
         }
         else
         {
-            page = int.Parse(FreePage.Text.ToString());
+            page = int.Parse(FreePage.Text);
         }
         // The requested page is clamped into 1..PageCount, then turned into a zero-based index;
         // "0" or "abc" both go to page 1.

@@ -67,8 +67,8 @@ public partial class Admin_dr : System.Web.UI.Page
                 FileUp.PostedFile.SaveAs(Pic);
                 MakeThumbnail(Pic, p_Pic, 180, 200);
                 System.IO.File.Delete(Pic);
-                string n = Admin_SQL.FiltChar(Mname.Text.ToString());
-                string p = Admin_SQL.FiltChar(Path.Text.ToString());
+                string n = Admin_SQL.FiltChar(Mname.Text);
+                string p = Admin_SQL.FiltChar(Path.Text);
                 if (moren.Checked)
                 {
                     File1 = "update wang_Style set IsDefault=0 where IsDefault=1";

@@ -94,7 +94,7 @@ public partial class Admin_lyshowN : System.Web.UI.Page
             if (leaveID == null || leaveID == "" || !cls.IsNumeric(leaveID))
             { return; }
             TextBox ReplyCon = (TextBox)e.Item.FindControl("huifu");
-            string Con = cls.FiltChar(ReplyCon.Text.ToString());
+            string Con = cls.FiltChar(ReplyCon.Text);
             string str = "update wan_LeaveWord set IsReply=1,ReplyContent='" + Con.ToString() + "',ReplyTime=getdate()  where LeaveID=" + leaveID;
             cls.SQL_Execute(str);
             Literal1.Text = cls.ErrStr("系统提示信息", "回复成功！", "errre",false);

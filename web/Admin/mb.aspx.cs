@@ -101,10 +101,10 @@ public partial class Admin_mb : System.Web.UI.Page
     protected void GoToPage_Click(object sender, EventArgs e)
     {
         int i = 0;
-        if (!Admin_SQL.IsNumeric(FreePage.Text.ToString()))
+        if (!Admin_SQL.IsNumeric(FreePage.Text))
         { i = 1; }
         else
-        { i = int.Parse(FreePage.Text.ToString()); }
+        { i = int.Parse(FreePage.Text); }
         if (i < 1)
         { i = 1; }
         else if (i > GridView1.PageCount)

@@ -144,7 +144,7 @@ public partial class Admin_ml : System.Web.UI.Page
         wan_Game objGame = new wan_Game();
         try
         {
-            objGame.UpDateGame(nGameID, txtGameName.Text, int.Parse(txtGameRank.Text.ToString()));
+            objGame.UpDateGame(nGameID, txtGameName.Text, int.Parse(txtGameRank.Text));
             BindGame();
             txtGameName.Text = "";
             txtGameRank.Text = "";

@@ -83,13 +83,13 @@ public partial class Admin_newshowddN : System.Web.UI.Page
     protected void GoToPage_Click(object sender, EventArgs e)
     {
         int PageCount = 0;
-        if (Admin_SQL.IsNumeric(FreePage.Text.ToString()) == false)
+        if (Admin_SQL.IsNumeric(FreePage.Text) == false)
         {
             PageCount = 1;
         }
         else
         {
-            PageCount = int.Parse(FreePage.Text.ToString());
+            PageCount = int.Parse(FreePage.Text);
         }
 
         if (PageCount < 1)
@@ -217,8 +217,8 @@ public partial class Admin_newshowddN : System.Web.UI.Page
     }
     protected void ChaXun_Click(object sender, EventArgs e)
     {
-        string xz = XChoose.SelectedValue.ToString();
-        string guanjianzi = Admin_SQL.FiltChar(GuanJianZi.Text.ToString().Trim());
+        string xz = XChoose.SelectedValue;
+        string guanjianzi = Admin_SQL.FiltChar(GuanJianZi.Text.Trim());
         int bianhao = 0;
         int.TryParse(guanjianzi, out bianhao);
         switch (int.Parse(xz))
@@ -239,10 +239,10 @@ public partial class Admin_newshowddN : System.Web.UI.Page
     protected void jisuandingdan_Click(object sender, EventArgs e)
     {
         AdminSite AdminSql = new AdminSite();
-        string DDD = Admin_SQL.FiltChar(DDID.Value.Trim().ToString());
-        string fangshi = Admin_SQL.FiltChar(FangShi.SelectedValue.ToString());
-        string jine = Admin_SQL.FiltChar(JinE.Text.Trim().ToString());
-        string shijian = Admin_SQL.FiltChar(RiQi.Text.Trim().ToString());
+        string DDD = Admin_SQL.FiltChar(DDID.Value.Trim());
+        string fangshi = Admin_SQL.FiltChar(FangShi.SelectedValue);
+        string jine = Admin_SQL.FiltChar(JinE.Text.Trim());
+        string shijian = Admin_SQL.FiltChar(RiQi.Text.Trim());
         int ddid = 0;
         int.TryParse(DDD, out ddid);
 

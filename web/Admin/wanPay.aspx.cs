@@ -114,13 +114,13 @@ public partial class Admin_wanPay:System.Web.UI.Page {
     {
         int i = 0;
 
-        if (Admin_SQL.IsNumeric(FreePage.Text.ToString()) == false)
+        if (Admin_SQL.IsNumeric(FreePage.Text) == false)
         {
             i = 1;
         }
         else
         {
-            i = int.Parse(FreePage.Text.ToString());
+            i = int.Parse(FreePage.Text);
         }
 
         if (i <= 1)
@@ -305,9 +305,9 @@ public partial class Admin_wanPay:System.Web.UI.Page {
     //订单号查询按钮单击事件
     protected void btnBusinessID_Click(object sender, EventArgs e)
     {
-        if (txtBusinessID.Text.ToString() != "")
+        if (txtBusinessID.Text != "")
         {
-            string BusinessID = Admin_SQL.FiltChar(txtBusinessID.Text.ToString());
+            string BusinessID = Admin_SQL.FiltChar(txtBusinessID.Text);
             int nSearchID; //不是数字的订单号查不到订单
             Session["str"] = "SELECT wan_Pay.BusinessID,wan_Pay.BankID,wan_Pay.State,wan_Pay.PayID,wan_Pay.PayTime,wan_Pay.PayName,wan_Pay.Money,wan_Pay.State,wan_Bank.BankName,wan_Admin.UserName FROM wan_Pay,wan_Admin,wan_Bank,wan_Business WHERE wan_Pay.BankID=wan_Bank.BankID AND wan_Business.UserID=wan_Admin.UserID AND wan_Business.BusinessID=wan_Pay.BusinessID AND wan_Business.BusinessID=" + (int.TryParse(BusinessID.Trim(), out nSearchID) ? nSearchID : 0) + "";
             Admin_SQL.GridView_BindPage(Session["str"].ToString(), grvOrder, false, FistPage, PrevPage, NextPage, LastPage, FreePage, GoToPage, SumPage, FenList);
@@ -320,11 +320,11 @@ public partial class Admin_wanPay:System.Web.UI.Page {
         HiddenField hidd = new HiddenField();
         hidd = (HiddenField)datex1.FindControl("hidd");
         int day;
-        day = DateTime.Parse(hidd.Value.ToString()).Day;
+        day = DateTime.Parse(hidd.Value).Day;
         int month;
-        month = DateTime.Parse(hidd.Value.ToString()).Month;
+        month = DateTime.Parse(hidd.Value).Month;
         int year;
-        year = DateTime.Parse(hidd.Value.ToString()).Year;
+        year = DateTime.Parse(hidd.Value).Year;
         Session["str"] = "SELECT wan_Pay.BusinessID,wan_Pay.BankID,wan_Pay.State,wan_Pay.PayTime,wan_Pay.PayID,wan_Pay.PayName,wan_Pay.Money,wan_Pay.State,wan_Bank.BankName,wan_Admin.UserName FROM wan_Pay,wan_Admin,wan_Bank,wan_Business WHERE wan_Pay.BankID=wan_Bank.BankID AND wan_Business.UserID=wan_Admin.UserID AND wan_Business.BusinessID=wan_Pay.BusinessID AND Day(wan_Pay.PayTime)=" + day + " AND Month(wan_Pay.PayTime)=" + month + " AND Year(wan_Pay.PayTime)=" + year + "";
         Admin_SQL.GridView_BindPage(Session["str"].ToString(), grvOrder, false, FistPage, PrevPage, NextPage, LastPage, FreePage, GoToPage, SumPage, FenList);
     }
@@ -360,10 +360,10 @@ public partial class Admin_wanPay:System.Web.UI.Page {
         if (txtBusiness.Text != "" && txtPayName.Text != "" && txtMoney.Text != "" && txtPayTime.Text != "")
         {
             int nBankID = int.Parse(ddlBank.SelectedValue);
-            int nBusinessID=int.Parse(txtBusiness.Text.ToString());
-            string strPayName=txtPayName.Text.ToString().Replace("'", "''");
-            string txtmonyStr=txtMoney.Text.ToString().Replace("'", "''");
-            DateTime dtPayTime=DateTime.Parse(txtPayTime.Text.ToString());
+            int nBusinessID=int.Parse(txtBusiness.Text);
+            string strPayName=txtPayName.Text.Replace("'", "''");
+            string txtmonyStr=txtMoney.Text.Replace("'", "''");
+            DateTime dtPayTime=DateTime.Parse(txtPayTime.Text);
             
             string strInertBank = "INSERT wan_Pay (BusinessID,BankID,PayName,Money,PayTime) VALUES ('" + nBusinessID + "','" + nBankID + "','" + strPayName + "','" + txtmonyStr + "','" + dtPayTime + "')";
             Admin_SQL.SQL_Execute(strInertBank);

@@ -118,7 +118,7 @@ public partial class Admin_cjwt : System.Web.UI.Page
             // rest are skipped.
             for (int i = 0; i < strArr.Length; i++)
             {
-                help.DeleteHelp(Convert.ToInt32(strArr[i].ToString()));
+                help.DeleteHelp(Convert.ToInt32(strArr[i]));
             }
             BindHelp();
             Response.Write("<script>alert('数据删除成功！');</script>");

@@ -90,7 +90,7 @@ public partial class Admin_dd : System.Web.UI.Page
         {
             for (int i = 0; i < strarry.Length; i++)
             {
-                Order.DeleteBusiness(Convert.ToInt32(strarry[i].ToString()));        //删除数据
+                Order.DeleteBusiness(Convert.ToInt32(strarry[i]));        //删除数据
             }
             BindOrder();                                   //刷新页面
             Response.Write("<script>alert('数据删除成功！');</script>");
@@ -147,7 +147,7 @@ public partial class Admin_dd : System.Web.UI.Page
         {
             for (int i = 0; i < strarry.Length; i++)
             {
-                Order.UpDateShengHe(Convert.ToInt32(strarry[i].ToString()), 1, int.Parse(Session["UserID"].ToString()));         //更新数据
+                Order.UpDateShengHe(Convert.ToInt32(strarry[i]), 1, int.Parse(Session["UserID"].ToString()));         //更新数据
             }
             BindOrder();                                   //刷新页面
             Response.Write("<script>alert('数据更新成功！');</script>");
@@ -168,7 +168,7 @@ public partial class Admin_dd : System.Web.UI.Page
         {
             for (int i = 0; i < strarry.Length; i++)
             {
-                Order.UpDateShengHe(Convert.ToInt32(strarry[i].ToString()), 0, int.Parse(Session["UserID"].ToString()));         //更新数据
+                Order.UpDateShengHe(Convert.ToInt32(strarry[i]), 0, int.Parse(Session["UserID"].ToString()));         //更新数据
             }
             BindOrder();                                   //刷新页面
             Response.Write("<script>alert('数据更新成功！');</script>");

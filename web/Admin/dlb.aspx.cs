@@ -129,15 +129,15 @@ public partial class Admin_dlb : System.Web.UI.Page
             case 1:
                 if (guanjian == "" || !Admin_SQL.IsNumeric(guanjian))
                 { guanjian = "0"; }
-                Session["str"] = "select PracticeID,PracticeName,AddressName,PracticeRealName,wan_Users.State as State,wan_Users.UserID as UserID from wan_Users,wan_Practice,wan_Address where wan_Users.UserID=wan_Practice.UserID and wan_Address.AddressID=wan_Practice.AddressID and wan_Practice.PracticeID=" + guanjian.ToString() + " order by wan_Users.UserID desc";
+                Session["str"] = "select PracticeID,PracticeName,AddressName,PracticeRealName,wan_Users.State as State,wan_Users.UserID as UserID from wan_Users,wan_Practice,wan_Address where wan_Users.UserID=wan_Practice.UserID and wan_Address.AddressID=wan_Practice.AddressID and wan_Practice.PracticeID=" + guanjian + " order by wan_Users.UserID desc";
                 break;
             case 2:
-                Session["str"] = "select PracticeID,PracticeName,AddressName,PracticeRealName,wan_Users.State as State,wan_Users.UserID as UserID from wan_Users,wan_Practice,wan_Address where wan_Users.UserID=wan_Practice.UserID and wan_Address.AddressID=wan_Practice.AddressID and wan_Practice.PracticeName like '%" + guanjian.ToString() + "%' order by wan_Users.UserID desc";
+                Session["str"] = "select PracticeID,PracticeName,AddressName,PracticeRealName,wan_Users.State as State,wan_Users.UserID as UserID from wan_Users,wan_Practice,wan_Address where wan_Users.UserID=wan_Practice.UserID and wan_Address.AddressID=wan_Practice.AddressID and wan_Practice.PracticeName like '%" + guanjian + "%' order by wan_Users.UserID desc";
                 break;
             case 3:
                 if (guanjian == "" || !Admin_SQL.IsNumeric(guanjian))
                 { guanjian = "0"; }
-                Session["str"] = "select wan_Practice.PracticeID,wan_Practice.PracticeName,AddressName,wan_Users.State as State,PracticeRealName,wan_Users.UserID as UserID from wan_Users,wan_Practice,wan_Address,wan_Business where wan_Users.UserID=wan_Practice.UserID and wan_Address.AddressID=wan_Practice.AddressID and wan_Business.PracticeID=wan_Practice.PracticeID and wan_Business.BusinessID=" + guanjian.ToString() + " order by wan_Users.UserID desc";
+                Session["str"] = "select wan_Practice.PracticeID,wan_Practice.PracticeName,AddressName,wan_Users.State as State,PracticeRealName,wan_Users.UserID as UserID from wan_Users,wan_Practice,wan_Address,wan_Business where wan_Users.UserID=wan_Practice.UserID and wan_Address.AddressID=wan_Practice.AddressID and wan_Business.PracticeID=wan_Practice.PracticeID and wan_Business.BusinessID=" + guanjian + " order by wan_Users.UserID desc";
                 break;
         }
         Admin_SQL.GridView_BindPage(Session["str"].ToString(), GridView1, false, FistPage, PrevPage, NextPage, LastPage, FreePage, GoToPage, SumPage, FenList);
@@ -154,9 +154,9 @@ public partial class Admin_dlb : System.Web.UI.Page
         {
             //====删除代练吧
             string str1 = e.CommandArgument.ToString();
-            str = "delete wan_Practice where UserID=" + str1.ToString();
+            str = "delete wan_Practice where UserID=" + str1;
             Admin_SQL.SQL_Execute(str);
-            str = "delete wan_Users where UserID=" + str1.ToString();
+            str = "delete wan_Users where UserID=" + str1;
             Admin_SQL.SQL_Execute(str);
             Admin_SQL.GridView_BindPage(Session["str"].ToString(), GridView1, false, FistPage, PrevPage, NextPage, LastPage, FreePage, GoToPage, SumPage, FenList);
             GridViewPiLiang();
@@ -164,7 +164,7 @@ public partial class Admin_dlb : System.Web.UI.Page
         if (e.CommandName == "KanZiLiao")
         {
             string str1 = e.CommandArgument.ToString();
-            Response.Redirect("newshowN.aspx?UserID=" + str1.ToString());
+            Response.Redirect("newshowN.aspx?UserID=" + str1);
         }
     }
 
@@ -284,7 +284,7 @@ public partial class Admin_dlb : System.Web.UI.Page
             string[] J_Array = k.Split(',');
             foreach (string J_s in J_Array)
             {
-                str = "insert wan_LeaveWord (LeaveBody,LeaveTime,LeaveTitle,ToWho,UserID) values ('" + textStr.ToString() + "','" + DateTime.Now.ToString() + "','" + titleStr.ToString() + "','0','" + J_s.ToString() + "')";
+                str = "insert wan_LeaveWord (LeaveBody,LeaveTime,LeaveTitle,ToWho,UserID) values ('" + textStr + "','" + DateTime.Now.ToString() + "','" + titleStr + "','0','" + J_s + "')";
                 Admin_SQL.SQL_Execute(str);
             }
             Admin_SQL.GridView_BindPage(Session["str"].ToString(), GridView1, false, FistPage, PrevPage, NextPage, LastPage, FreePage, GoToPage, SumPage, FenList);

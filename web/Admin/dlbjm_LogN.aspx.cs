@@ -28,9 +28,9 @@ public partial class Admin_dlbjm_LogN : System.Web.UI.Page
             {
                 str = Request.QueryString["id"].ToString();
                 str = Admin_SQL.FiltChar(str);
-                if (str.ToString() != "")
+                if (str != "")
                 {
-                    str = "select Intro,AgreeBody from wan_Agree where AgreeID=" + int.Parse(str.ToString()).ToString();
+                    str = "select Intro,AgreeBody from wan_Agree where AgreeID=" + int.Parse(str).ToString();
                     SqlDataReader sdr = Admin_SQL.Data_Reader(str);
                     if (sdr.HasRows)
                     {

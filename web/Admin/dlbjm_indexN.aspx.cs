@@ -39,7 +39,7 @@ public class Admin_dlbjm_indexN : Page, IRequiresSessionState {
                 str = Request.QueryString["id"].ToString();
                 str = Admin_SQL.FiltChar(str);
                 int joinId;
-                if (str.ToString() != "" && int.TryParse(str, out joinId)) {
+                if (str != "" && int.TryParse(str, out joinId)) {
                     str = "select JoinTitle,JoinBody from wan_Join where JoinID=" + joinId;
                     SqlDataReader reader = Admin_SQL.Data_Reader(str);
                     if (reader.HasRows) {

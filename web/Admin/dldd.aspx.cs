@@ -111,7 +111,7 @@ public partial class Admin_dldd : System.Web.UI.Page
         if (e.CommandName == "Delet")
         {
             string BusinessID = e.CommandArgument.ToString();
-            str = "delete wan_Business where BusinessID=" + BusinessID.ToString();
+            str = "delete wan_Business where BusinessID=" + BusinessID;
             Admin_SQL.SQL_Execute(str);
             Admin_SQL.GridView_BindPage(Session["str"].ToString(), GridView1, false, FistPage, PrevPage, NextPage, LastPage, FreePage, GoToPage, SumPage, FenList);
             GridViewPiLiang();
@@ -119,7 +119,7 @@ public partial class Admin_dldd : System.Web.UI.Page
         if (e.CommandName == "KanZiLiao")
         {
             string BusinessID = e.CommandArgument.ToString();
-            Response.Redirect("dlddshowN.aspx?BusinessID=" + BusinessID.ToString());
+            Response.Redirect("dlddshowN.aspx?BusinessID=" + BusinessID);
         }
     }
 
@@ -287,16 +287,16 @@ public partial class Admin_dldd : System.Web.UI.Page
         string RiQiQi = Admin_SQL.FiltChar(RiQi.Text.Trim()).Replace("'", "''");
 
         //先记汇款，记成功后才把订单设置为已结算
-        str = "select PracticeName from wan_Business where BusinessID=" + DDID.ToString();
+        str = "select PracticeName from wan_Business where BusinessID=" + DDID;
         SqlDataReader dr = mm.Data_Reader(str);
         if (dr.Read())
-            str = "insert wan_Pay (BusinessID,BankID,PayName,Money,PayToName,PayTime) values ('" + DDID.ToString() + "','" + BankID.Replace("'", "''") + "','" + Admin_SQL.GetName(Session["UserID"].ToString()) + "','" + Jine.ToString() + "','" + dr[0].ToString().Replace("'", "''") + "','" + RiQiQi.ToString() + "')";
+            str = "insert wan_Pay (BusinessID,BankID,PayName,Money,PayToName,PayTime) values ('" + DDID + "','" + BankID.Replace("'", "''") + "','" + Admin_SQL.GetName(Session["UserID"].ToString()) + "','" + Jine + "','" + dr[0].ToString().Replace("'", "''") + "','" + RiQiQi + "')";
         dr.Close();
         mm.Data_Close();
 
         Admin_SQL.SQL_Execute(str);
 
-        str = "update wan_Business set JieSuan=1 where BusinessID=" + DDID.ToString();
+        str = "update wan_Business set JieSuan=1 where BusinessID=" + DDID;
         Admin_SQL.SQL_Execute(str);
         Admin_SQL.GridView_BindPage(Session["str"].ToString(), GridView1, false, FistPage, PrevPage, NextPage, LastPage, FreePage, GoToPage, SumPage, FenList);
         GridViewPiLiang();

@@ -35,7 +35,7 @@ public partial class Admin_dr : System.Web.UI.Page
             bool typeok = false;
             for (int i = 0; i < filetype.Length; i++)
             {
-                if (FileUp.PostedFile.ContentType.ToString() == filetype[i].ToString())
+                if (FileUp.PostedFile.ContentType.ToString() == filetype[i])
                 {
                     typeok = true;
                     break;
@@ -73,11 +73,11 @@ public partial class Admin_dr : System.Web.UI.Page
                 {
                     File1 = "update wang_Style set IsDefault=0 where IsDefault=1";
                     Admin_SQL.SQL_Execute(File1);
-                    File1 = "insert wang_Style (StylePic,StyleTitle,StylePath,IsDefault) values ('" + w_Pic.ToString() + "','" + n.ToString() + "','" + p.ToString() + "','1')";
+                    File1 = "insert wang_Style (StylePic,StyleTitle,StylePath,IsDefault) values ('" + w_Pic + "','" + n + "','" + p + "','1')";
                 }
                 else
                 {
-                    File1 = "insert wang_Style (StylePic,StyleTitle,StylePath,IsDefault) values ('" + w_Pic.ToString() + "','" + n.ToString() + "','" + p.ToString() + "','0')";
+                    File1 = "insert wang_Style (StylePic,StyleTitle,StylePath,IsDefault) values ('" + w_Pic + "','" + n + "','" + p + "','0')";
                 }
                 Admin_SQL.SQL_Execute(File1);
                 Literal1.Text = Admin_SQL.ErrStr("系统提示信息", "恭喜您！添加模板成功!<br/>预览图上传成功！", "errre", false);

@@ -150,7 +150,7 @@ public partial class Admin_hydt : System.Web.UI.Page
         {
             for (i = 0; i < arr.Length; i++)
             {
-                objMoveMent.DeleteMoveMent(Convert.ToInt32(arr[i].ToString()));
+                objMoveMent.DeleteMoveMent(Convert.ToInt32(arr[i]));
             }
             BindMoveMent();
             Response.Write("<script>alert('数据删除成功！');</script>");

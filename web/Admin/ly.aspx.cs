@@ -111,7 +111,7 @@ public partial class Admin_ly : System.Web.UI.Page
         if (e.CommandName == "Delet")
         {
             string CID = e.CommandArgument.ToString();
-            str = "delete wan_LeaveWord where LeaveID=" + int.Parse(CID.ToString()).ToString();
+            str = "delete wan_LeaveWord where LeaveID=" + int.Parse(CID).ToString();
             Admin_SQL.SQL_Execute(str);
             Admin_SQL.GridView_BindPage(Session["str"].ToString(), GridView1, false, FistPage, PrevPage, NextPage, LastPage, FreePage, GoToPage, SumPage, FenList);
             GridViewPiLiang();

@@ -68,7 +68,7 @@ public partial class Admin_lyshowN : System.Web.UI.Page
             string Btody = HttpUtility.HtmlEncode(myDataReader["LeaveBody"].ToString()).Replace("\r", "<BR/>");
             Btody = Btody.Replace("chr(32)", "&nbsp;&nbsp;");
             
-            Body.Text = Btody.ToString();
+            Body.Text = Btody;
             ReplyCon.Text = myDataReader["ReplyContent"].ToString();
 
             if (int.Parse(myDataReader["IsReply"].ToString()) == 0 && int.Parse(myDataReader["ToWho"].ToString()) == 1)
@@ -95,7 +95,7 @@ public partial class Admin_lyshowN : System.Web.UI.Page
             { return; }
             TextBox ReplyCon = (TextBox)e.Item.FindControl("huifu");
             string Con = cls.FiltChar(ReplyCon.Text);
-            string str = "update wan_LeaveWord set IsReply=1,ReplyContent='" + Con.ToString() + "',ReplyTime=getdate()  where LeaveID=" + leaveID;
+            string str = "update wan_LeaveWord set IsReply=1,ReplyContent='" + Con + "',ReplyTime=getdate()  where LeaveID=" + leaveID;
             cls.SQL_Execute(str);
             Literal1.Text = cls.ErrStr("系统提示信息", "回复成功！", "errre",false);
         }

@@ -37,13 +37,13 @@ public partial class Admin_mb : System.Web.UI.Page
         if (e.CommandName == "Delet")
         {
             string j = e.CommandArgument.ToString();
-            str = "select StyleID from wang_Style where IsDefault=1 and StyleID=" + j.ToString();
+            str = "select StyleID from wang_Style where IsDefault=1 and StyleID=" + j;
             if (Admin_SQL.GetDataCount(str) > 0)
             {
                 Literal1.Text = Admin_SQL.ErrStr("系统提示信息", "对不起！您不能删除系统默认模板！", "errre",false);
                 return;
             }
-            str = "select StylePic from wang_Style where StyleID=" + j.ToString();
+            str = "select StylePic from wang_Style where StyleID=" + j;
             SqlDataReader myitem = Admin_SQL.Data_Reader(str);
             if (myitem.Read())
             {
@@ -53,7 +53,7 @@ public partial class Admin_mb : System.Web.UI.Page
                 }
                 myitem.Close();
             }
-            str = "delete wang_Style where StyleID=" + j.ToString();
+            str = "delete wang_Style where StyleID=" + j;
             Admin_SQL.SQL_Execute(str);
 
         }
@@ -62,7 +62,7 @@ public partial class Admin_mb : System.Web.UI.Page
             string j = e.CommandArgument.ToString();
             str = "update wang_Style set IsDefault=0 where IsDefault=1";
             Admin_SQL.SQL_Execute(str);
-            str = "update wang_Style set IsDefault=1 where StyleID=" + j.ToString();
+            str = "update wang_Style set IsDefault=1 where StyleID=" + j;
             Admin_SQL.SQL_Execute(str);
             
         }

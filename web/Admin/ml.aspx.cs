@@ -116,7 +116,7 @@ public partial class Admin_ml : System.Web.UI.Page
         {
             for (int i = 0; i < arAdminID.Length; i++)
             {
-                objGame.DeleteGame(Convert.ToInt32(arAdminID[i].ToString()));
+                objGame.DeleteGame(Convert.ToInt32(arAdminID[i]));
             }
             BindGame();
             Response.Write("<script>alert('数据删除成功！');</script>");

@@ -121,7 +121,7 @@ public partial class Admin_newshowddN : System.Web.UI.Page
         if (e.CommandName == "KanZiLiao")
         {
             string id = e.CommandArgument.ToString();
-            Response.Redirect("dlddshowN.aspx?BusinessID=" + id.ToString());
+            Response.Redirect("dlddshowN.aspx?BusinessID=" + id);
         }
     }
     protected void BatchDele_Click(object sender, EventArgs e)
@@ -227,7 +227,7 @@ public partial class Admin_newshowddN : System.Web.UI.Page
                 Session["str"] = "select BusinessID,GameTask,DelayTime,wan_Practice.PracticeID,wan_Practice.PracticeName,wan_Game.GameName,wan_Business.CreateTime,wan_Business.State,JieSuan,GameStart from wan_Business,wan_Practice,wan_Game where wan_Business.PracticeID=wan_Practice.PracticeID and wan_Game.GameID=wan_Business.GameID and ShengHe=1 and wan_Practice.PracticeID=" + bianhao.ToString();//输入要询问的SQL语句。
                 break;
             case 2:
-                Session["str"] = "select BusinessID,GameTask,DelayTime,wan_Practice.PracticeID,wan_Practice.PracticeName,wan_Game.GameName,wan_Business.CreateTime,wan_Business.State,JieSuan,GameStart from wan_Business,wan_Practice,wan_Game where wan_Business.PracticeID=wan_Practice.PracticeID and wan_Game.GameID=wan_Business.GameID and ShengHe=1 and  wan_Practice.PracticeName like '%" + guanjianzi.ToString() + "%' order by wan_Business.BusinessID desc";//输入要询问的SQL语句。
+                Session["str"] = "select BusinessID,GameTask,DelayTime,wan_Practice.PracticeID,wan_Practice.PracticeName,wan_Game.GameName,wan_Business.CreateTime,wan_Business.State,JieSuan,GameStart from wan_Business,wan_Practice,wan_Game where wan_Business.PracticeID=wan_Practice.PracticeID and wan_Game.GameID=wan_Business.GameID and ShengHe=1 and  wan_Practice.PracticeName like '%" + guanjianzi + "%' order by wan_Business.BusinessID desc";//输入要询问的SQL语句。
                 break;
             case 3:
                 Session["str"] = "select BusinessID,GameTask,DelayTime,wan_Practice.PracticeID,wan_Practice.PracticeName,wan_Game.GameName,wan_Business.CreateTime,wan_Business.State,JieSuan,GameStart from wan_Business,wan_Practice,wan_Game where wan_Business.PracticeID=wan_Practice.PracticeID and wan_Game.GameID=wan_Business.GameID and ShengHe=1 and wan_Business.BusinessID=" + bianhao.ToString() + " order by wan_Business.BusinessID desc";//输入要询问的SQL语句。
@@ -251,7 +251,7 @@ public partial class Admin_newshowddN : System.Web.UI.Page
         SqlDataReader dr1 = AdminSql.Data_Reader(str);
         if (dr1.Read())
         {
-            str = "insert wan_Pay (BusinessID,BankID,PayName,Money,PayToName,PayTime) values ('" + ddid.ToString() + "','" + fangshi.ToString() + "','" + Admin_SQL.GetName(Session["UserID"].ToString()).Replace("'", "''") + "','" + jine.ToString() + "','" + dr1[0].ToString().Replace("'", "''") + "','" + shijian.ToString() + "')";
+            str = "insert wan_Pay (BusinessID,BankID,PayName,Money,PayToName,PayTime) values ('" + ddid.ToString() + "','" + fangshi + "','" + Admin_SQL.GetName(Session["UserID"].ToString()).Replace("'", "''") + "','" + jine + "','" + dr1[0].ToString().Replace("'", "''") + "','" + shijian + "')";
         }
         dr1.Close();
         AdminSql.Data_Close();

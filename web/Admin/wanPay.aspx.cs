@@ -187,7 +187,7 @@ public partial class Admin_wanPay:System.Web.UI.Page {
         {
             for (i = 0; i < BusinessID.Length; i++)
             {
-                string strDelete = "DELETE wan_Pay WHERE BusinessID=" + Convert.ToInt32(BusinessID[i].ToString()) + "";
+                string strDelete = "DELETE wan_Pay WHERE BusinessID=" + Convert.ToInt32(BusinessID[i]) + "";
                 Admin_SQL.SQL_Execute(strDelete);
             }
             Admin_SQL.GridView_BindPage(Session["str"].ToString(), grvOrder, false, FistPage, PrevPage, NextPage, LastPage, FreePage, GoToPage, SumPage, FenList);

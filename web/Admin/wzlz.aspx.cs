@@ -137,7 +137,7 @@ public partial class Admin_wzlz : System.Web.UI.Page
         {
             for (int i = 0; i < strarry.Length; i++)
             {
-                LeaveWordInfo.DeleteLeaveword(Convert.ToInt32(strarry[i].ToString()));
+                LeaveWordInfo.DeleteLeaveword(Convert.ToInt32(strarry[i]));
             }
             BindLeaveword();                                   //刷新页面
             Response.Write("<script>alert('数据删除成功！');</script>");

@@ -47,7 +47,7 @@ public partial class Admin_dlddshowN : System.Web.UI.Page
             int sunAllTime = sunTask + sunDelay;                                        //延时天数+游戏天数
             DateTime GameS = Convert.ToDateTime(dr["GameStart"].ToString()).AddDays(sunAllTime);        //开始时间+游戏天数+延时天数
             TimeSpan span = GameS.Subtract(DateTime.Now);
-            if (Convert.ToInt32(span.Days.ToString()) >= 0)
+            if (span.Days >= 0)
             {
                 Time.Text = "剩余" + span.Days.ToString() + "天";               //显示剩余时间
             }

@@ -63,7 +63,7 @@ public partial class Admin_game : System.Web.UI.Page
             bi = (Label)e.Item.FindControl("bi");
             li = (Literal)e.Item.FindControl("Wid");
             System.Data.Common.DbDataRecord row = (System.Data.Common.DbDataRecord)e.Item.DataItem;
-            double precent = Convert.ToDouble((Convert.ToDouble(row["GameNum"].ToString())) / (Convert.ToDouble(Session["sum"].ToString())));
+            double precent = (Convert.ToDouble(row["GameNum"].ToString())) / (Convert.ToDouble(Session["sum"].ToString()));
             li.Text = precent.ToString("p");
             precent = (Convert.ToDouble(row["GameNum"].ToString())) / (Convert.ToDouble(Session["sum"].ToString()));
             bi.Text = precent.ToString("p");

@@ -165,8 +165,8 @@ public partial class Admin_newshowddN : System.Web.UI.Page
                     int iIndex = rowView["GameTask"].ToString().IndexOf("天等级");
                     int days = int.Parse(rowView["GameTask"].ToString().Substring(0, iIndex));
                     int delay = int.Parse(rowView["DelayTime"].ToString());
-                    int ToDay = (int)(days + delay);
-                    DateTime Finish = Convert.ToDateTime(rowView["GameStart"].ToString()).AddDays(ToDay); ;
+                    int ToDay = days + delay;
+                    DateTime Finish = Convert.ToDateTime(rowView["GameStart"].ToString()).AddDays(ToDay);
                     if (Finish > DateTime.Now)
                     {
                         JinDuState.Text = "<span style='color:#009900'>代练中</span>";

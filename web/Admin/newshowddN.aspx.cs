@@ -82,26 +82,26 @@ public partial class Admin_newshowddN : System.Web.UI.Page
     //跳页代码:
     protected void GoToPage_Click(object sender, EventArgs e)
     {
-        int PageCount = 0;
+        int page = 0;
         if (Admin_SQL.IsNumeric(FreePage.Text) == false)
         {
-            PageCount = 1;
+            page = 1;
         }
         else
         {
-            PageCount = int.Parse(FreePage.Text);
+            page = int.Parse(FreePage.Text);
         }
 
-        if (PageCount < 1)
+        if (page < 1)
         {
-            PageCount = 1;
+            page = 1;
         }
-        else if (PageCount > GridView1.PageCount)
+        else if (page > GridView1.PageCount)
         {
-            PageCount = GridView1.PageCount;
+            page = GridView1.PageCount;
         }
 
-        GridView1.PageIndex = PageCount - 1;
+        GridView1.PageIndex = page - 1;
         Admin_SQL.GridView_BindPage(Session["str"].ToString(), GridView1, false, FistPage, PrevPage, NextPage, LastPage, FreePage, GoToPage, SumPage, FenList);
         GridViewPiLiang();
     }

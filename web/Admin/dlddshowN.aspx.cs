@@ -41,8 +41,8 @@ public partial class Admin_dlddshowN : System.Web.UI.Page
             Literal JinDu = (Literal)e.Item.FindControl("JinDuState");                  //进度状态
             Literal JieSuanState = (Literal)e.Item.FindControl("JieSuanState");                  //结算状态
             //进度运行时间计算
-            int Time1 = dr["GameTask"].ToString().IndexOf("天等级");
-            int sunTask = int.Parse(dr["GameTask"].ToString().Substring(0, Time1));     //游戏天数
+            int pos = dr["GameTask"].ToString().IndexOf("天等级");
+            int sunTask = int.Parse(dr["GameTask"].ToString().Substring(0, pos));     //游戏天数
             int sunDelay = int.Parse(dr["DelayTime"].ToString());                       //延时天数
             int sunAllTime = sunTask + sunDelay;                                        //延时天数+游戏天数
             DateTime GameS = Convert.ToDateTime(dr["GameStart"].ToString()).AddDays(sunAllTime);        //开始时间+游戏天数+延时天数

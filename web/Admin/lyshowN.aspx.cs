@@ -37,7 +37,7 @@ public partial class Admin_lyshowN : System.Web.UI.Page
             Literal WhoLog = (Literal)e.Item.FindControl("WhoTo");
             Literal Body = (Literal)e.Item.FindControl("neirong");
             TextBox ReplyCon = (TextBox)e.Item.FindControl("huifu");
-            Button LinkButton1 = (Button)e.Item.FindControl("queding");
+            Button queding = (Button)e.Item.FindControl("queding");
             DbDataRecord myDataReader = (DbDataRecord)e.Item.DataItem;
 
             AdminSite cls = new AdminSite();
@@ -73,13 +73,13 @@ public partial class Admin_lyshowN : System.Web.UI.Page
 
             if (int.Parse(myDataReader["IsReply"].ToString()) == 0 && int.Parse(myDataReader["ToWho"].ToString()) == 1)
             {
-                LinkButton1.Enabled = true;
+                queding.Enabled = true;
                 string strState = "update wan_LeaveWord set State=1 where LeaveID=" + Request.QueryString["LeaveID"].ToString();
                 cls.SQL_Execute(strState);
             }
             else
             {
-                LinkButton1.Enabled = false;
+                queding.Enabled = false;
                 ReplyCon.ToolTip = "您不能修改回复后及代练吧回复的内容！";
             }
 

@@ -17,8 +17,8 @@ public partial class Details : System.Web.UI.Page
             { 
                 return; 
             }
-            string hide = UserSite.LoginName();
-            if (hide != null)
+            string loginName = UserSite.LoginName();
+            if (loginName != null)
             {
                 panLogin.Visible = true;
                 panUnLogin.Visible = false;
@@ -69,7 +69,7 @@ public partial class Details : System.Web.UI.Page
                 labState1.Text = "已受理";
                 labTime1.Text = "---";
             }
-            if (System.Convert.ToInt32(nTS.ToString()) >= 0)
+            if (nTS >= 0)
             {
                 labTime1.Text = "剩余" + ts.Days.ToString() + "天";
             }
@@ -123,7 +123,7 @@ public partial class Details : System.Web.UI.Page
                 labState.Text = "已受理";
                 labTime.Text = "---";
             }
-            if (System.Convert.ToInt32(nTS.ToString()) >= 0)
+            if (nTS >= 0)
             {
                 labTime.Text = "剩余" + ts.Days.ToString() + "天";
             }

@@ -41,12 +41,12 @@ public partial class AllMySearch : System.Web.UI.Page
     protected string Date(DateTime dt)
     {
         string str = "";
-        TimeSpan t1;
-        int t2;
+        TimeSpan ts;
+        int days;
         DateTime now = DateTime.Now;
-        t1 = DateTime.Parse(now.Date.ToShortDateString()) - DateTime.Parse(dt.ToString());
-        t2 = t1.Days;
-        if (t2 <= 3)
+        ts = DateTime.Parse(now.Date.ToShortDateString()) - DateTime.Parse(dt.ToString());
+        days = ts.Days;
+        if (days <= 3)
         {
             str = "<img border='0' src='App_Themes/Win/Images/new.gif'/>";
         }
@@ -93,13 +93,13 @@ public partial class AllMySearch : System.Web.UI.Page
     protected void GoToPage_Click(object sender, EventArgs e)
     {
         int nIndex = 0;
-        if (!admin.IsNumeric(FreePage.Text.ToString()))
+        if (!admin.IsNumeric(FreePage.Text))
         {
             nIndex = 1;
         }
         else
         {
-            nIndex = int.Parse(FreePage.Text.ToString());
+            nIndex = int.Parse(FreePage.Text);
         }
         if (nIndex < 1)
         {

@@ -59,7 +59,7 @@ public partial class Alipay : System.Web.UI.Page
             //交易类型
             string exterface = "trade_create_by_buyer";
             //商户ID
-            string strio = HeID.ToString();
+            string strio = HeID;
             //签名类型
             string strType = "MD5";
             //商品描述
@@ -73,9 +73,9 @@ public partial class Alipay : System.Web.UI.Page
             //被指定返回域
             string show_return_url = "www.alipay.com";
             //用户邮箱
-            string payee_account = email.ToString();
+            string payee_account = email;
             //用户密钥
-            string mypass = pass.ToString();
+            string mypass = pass;
             //支付成功页面
             string returnUrl = Request.Url.GetLeftPart(UriPartial.Authority) + ResolveUrl("~/alipay_return.aspx");
             //通知处理URL

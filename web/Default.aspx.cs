@@ -17,8 +17,8 @@ public partial class _Default : System.Web.UI.Page,IRequiresSessionState
     protected void Page_Load(object sender, EventArgs e)
     {
         AdminSite AS = new AdminSite();
-        mycss.InnerHtml = AS.GetCssPass().ToString();
-        mycss.Title = AS.GetTitle().ToString();
+        mycss.InnerHtml = AS.GetCssPass();
+        mycss.Title = AS.GetTitle();
 
         if (!this.IsPostBack)
         {
@@ -52,7 +52,7 @@ public partial class _Default : System.Web.UI.Page,IRequiresSessionState
 
 //***WWW
 
-        Literal1.Text = AS.WriteWWW().ToString();
+        Literal1.Text = AS.WriteWWW();
     }
 
     protected void LBView1_Click(object sender, EventArgs e)
@@ -200,7 +200,7 @@ public partial class _Default : System.Web.UI.Page,IRequiresSessionState
             wan_Message myMessage = new wan_Message();
             try
             {
-                myMessage.AddMessage(this.ddlGameLine.SelectedValue.ToString(),int.Parse(this.ddlGame.SelectedValue), txtMessageQQ.Text, txtMessagePhone.Text, txtMessageOrder.Text);
+                myMessage.AddMessage(this.ddlGameLine.SelectedValue,int.Parse(this.ddlGame.SelectedValue), txtMessageQQ.Text, txtMessagePhone.Text, txtMessageOrder.Text);
                 this.BindMessageSearch();
                 txtMessageQQ.Text = "";
                 txtMessagePhone.Text = "";

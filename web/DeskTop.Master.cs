@@ -32,10 +32,10 @@ public partial class DeskTop : System.Web.UI.MasterPage
             }
             dr.Close();
 
-            Literal1.Text = a.WriteWWW().ToString();
-            mycss.InnerHtml = a.GetCssPass().ToString();
+            Literal1.Text = a.WriteWWW();
+            mycss.InnerHtml = a.GetCssPass();
         }
-        mycss.Title = a.GetTitle().ToString();
+        mycss.Title = a.GetTitle();
     }
     private void BinddlNotice()
     {

@@ -40,9 +40,9 @@ public partial class Order : System.Web.UI.Page
     protected void Page_Load(object sender, EventArgs e)
     {
         AdminSite a = new AdminSite();
-        Literal1.Text = a.WriteWWW().ToString();
-        mycss.InnerHtml = a.GetCssPass().ToString();
-        mycss.Title = a.GetTitle().ToString();
+        Literal1.Text = a.WriteWWW();
+        mycss.InnerHtml = a.GetCssPass();
+        mycss.Title = a.GetTitle();
         if (!Page.IsPostBack)
         {
             wan_Company company = new wan_Company();

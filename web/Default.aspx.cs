@@ -294,16 +294,14 @@ public partial class _Default : System.Web.UI.Page,IRequiresSessionState
 
             Literal litState = (Literal)e.Row.FindControl("litState");
 
-            int dy1 = myView["GameTask"].ToString().IndexOf("天等级");
-            int dy2 = int.Parse(myView["GameTask"].ToString().Substring(0, dy1));
+            int tianIndex = myView["GameTask"].ToString().IndexOf("天等级");
+            int nDaysSum = int.Parse(myView["GameTask"].ToString().Substring(0, tianIndex));
 
 
-            int dy3 = int.Parse(myView["DelayTime"].ToString());
-            int dy4 = dy2 + dy3;
+            int nDelayDay = int.Parse(myView["DelayTime"].ToString());
+            int nSumDays = nDaysSum + nDelayDay;
 
-            DateTime dt = Convert.ToDateTime(myView["GameStart"].ToString()).AddDays(dy4);
-
-            TimeSpan ts = dt.Subtract(System.DateTime.Now);
+            DateTime dt = Convert.ToDateTime(myView["GameStart"].ToString()).AddDays(nSumDays);
 
             if (Convert.ToDateTime(myView["GameStart"].ToString()) <= System.DateTime.Now)
             {

@@ -21,7 +21,7 @@ public partial class DeskTop : System.Web.UI.MasterPage
     {
         BinddlNotice();
         BinddlHelp();
-        AdminSite a = new AdminSite();
+        AdminSite site = new AdminSite();
         if (!Page.IsPostBack)
         {
             wan_Company company = new wan_Company();
@@ -32,23 +32,23 @@ public partial class DeskTop : System.Web.UI.MasterPage
             }
             dr.Close();
 
-            Literal1.Text = a.WriteWWW();
-            mycss.InnerHtml = a.GetCssPass();
+            Literal1.Text = site.WriteWWW();
+            mycss.InnerHtml = site.GetCssPass();
         }
-        mycss.Title = a.GetTitle();
+        mycss.Title = site.GetTitle();
     }
     private void BinddlNotice()
     {
-        wan_Notice gm = new wan_Notice();
-        System.Data.SqlClient.SqlDataReader dr = gm.GetNotice();
+        wan_Notice notice = new wan_Notice();
+        System.Data.SqlClient.SqlDataReader dr = notice.GetNotice();
         dlNotice.DataSource = dr;
         dlNotice.DataBind();
         dr.Close();
     }
     private void BinddlHelp()
     {
-        wan_Help gm = new wan_Help();
-        System.Data.SqlClient.SqlDataReader dr = gm.GetHelpTop5();
+        wan_Help help = new wan_Help();
+        System.Data.SqlClient.SqlDataReader dr = help.GetHelpTop5();
         dlHelp.DataSource = dr;
         dlHelp.DataBind();
         dr.Close();

@@ -39,10 +39,10 @@ public partial class Order : System.Web.UI.Page
     private int nGameID = 1;
     protected void Page_Load(object sender, EventArgs e)
     {
-        AdminSite a = new AdminSite();
-        Literal1.Text = a.WriteWWW();
-        mycss.InnerHtml = a.GetCssPass();
-        mycss.Title = a.GetTitle();
+        AdminSite site = new AdminSite();
+        Literal1.Text = site.WriteWWW();
+        mycss.InnerHtml = site.GetCssPass();
+        mycss.Title = site.GetTitle();
         if (!Page.IsPostBack)
         {
             wan_Company company = new wan_Company();

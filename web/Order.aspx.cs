@@ -91,10 +91,9 @@ public partial class Order : System.Web.UI.Page
         {
             try
             {
-                System.Web.UI.WebControls.HiddenField HdTime = new HiddenField();
-                HdTime = (System.Web.UI.WebControls.HiddenField)datex1.FindControl("hidd");
+                System.Web.UI.WebControls.HiddenField HdTime = (System.Web.UI.WebControls.HiddenField)datex1.FindControl("hidd");
                 wan_Business business = new wan_Business();
-                business.AddBusiness(int.Parse(ddlGame.SelectedValue), txtGameMessage.Text, txtBGameID.Text, txtDay.Text + "天" + ddlLeave.SelectedValue + "从" + txtStart.Text + "到" + txtEnd.Text, txtDelayTime.Text, DateTime.Parse(HdTime.Value.ToString()), rbtModeTime.SelectedValue, txtQQ.Text, txtMobile.Text, txtPhone.Text, txtPracticeName.Text, txtPracticeID.Text, txtPay.Text, rbtCard.SelectedValue, txtAgreemet.Text);
+                business.AddBusiness(int.Parse(ddlGame.SelectedValue), txtGameMessage.Text, txtBGameID.Text, txtDay.Text + "天" + ddlLeave.SelectedValue + "从" + txtStart.Text + "到" + txtEnd.Text, txtDelayTime.Text, DateTime.Parse(HdTime.Value), rbtModeTime.SelectedValue, txtQQ.Text, txtMobile.Text, txtPhone.Text, txtPracticeName.Text, txtPracticeID.Text, txtPay.Text, rbtCard.SelectedValue, txtAgreemet.Text);
 
                 txtGameMessage.Text = "";
                 txtBGameID.Text = "";

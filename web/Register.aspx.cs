@@ -181,8 +181,8 @@ public partial class Register : System.Web.UI.Page
         {
             if (cblGame.Items[i].Selected)
             {
-                GameID.Add(cblGame.Items[i].Value.ToString());
-                GameList.Add(cblGame.Items[i].Text.ToString());
+                GameID.Add(cblGame.Items[i].Value);
+                GameList.Add(cblGame.Items[i].Text);
             }
         }
     }

@@ -47,14 +47,14 @@ public partial class Admin_AddAdmin : System.Web.UI.Page//用户验证
                 {
                     for (int i = 0; i <= ZuLei.Items.Count-1; i++)
                     {
-                        if (ZuLei.Items[i].Value.ToString() == dr1[0].ToString())
+                        if (ZuLei.Items[i].Value == dr1[0].ToString())
                         {
                             ZuLei.SelectedIndex = i;
                             break;
                         }
                     }
                     AdminName.Text = dr1[1].ToString();
-                    if (AdminName.Text.ToString() == "admin")
+                    if (AdminName.Text == "admin")
                     {
                         ZuLei.Enabled = false;
                     }
@@ -67,15 +67,15 @@ public partial class Admin_AddAdmin : System.Web.UI.Page//用户验证
     protected void Button1_Click(object sender, EventArgs e)
     {
         Users Users = new Users();
-        string zl = Admin_SQL.FiltChar(ZuLei.SelectedValue.ToString());
-        string adminname = Admin_SQL.FiltChar(AdminName.Text.ToString().Trim());
-        string adminpass = Admin_SQL.FiltChar(AdminPass.Text.ToString().Trim());
-        string str1 = adminpass.ToString();
+        string zl = Admin_SQL.FiltChar(ZuLei.SelectedValue);
+        string adminname = Admin_SQL.FiltChar(AdminName.Text.Trim());
+        string adminpass = Admin_SQL.FiltChar(AdminPass.Text.Trim());
+        string str1 = adminpass;
         adminpass = Users.Encrypt(adminpass);
 
         if (Button1.Text == "添加管理员")
         {
-            str = "select UserName from wan_Admin where UserName='" + adminname.ToString() + "'";
+            str = "select UserName from wan_Admin where UserName='" + adminname + "'";
             if (Admin_SQL.GetDataCount(str) > 0)
             {
                 Literal1.Text = Admin_SQL.ErrStr("系统提示信息", "对不起！此管理员已经存在，请更换其他名字！", "errr", false);
@@ -83,26 +83,26 @@ public partial class Admin_AddAdmin : System.Web.UI.Page//用户验证
             }
             else
             {
-                str = "insert wan_Admin (UserName,Password,RoleID) values ('" + adminname.ToString() + "','" + adminpass.ToString() + "','" + zl.ToString() + "')";
+                str = "insert wan_Admin (UserName,Password,RoleID) values ('" + adminname + "','" + adminpass + "','" + zl + "')";
                 Admin_SQL.SQL_Execute(str);
-                Literal1.Text = Admin_SQL.ErrStr("系统提示信息", "恭喜您！添加管理员成功！<br/>请牢记您的密码：" + str1.ToString(), "errr", false);
+                Literal1.Text = Admin_SQL.ErrStr("系统提示信息", "恭喜您！添加管理员成功！<br/>请牢记您的密码：" + str1, "errr", false);
             }
         }
         else if (Button1.Text == "修改管理员")
         {
             int userid = 0;
             int.TryParse(Request.QueryString["UserID"], out userid);
-            if (str1.ToString() == "")
+            if (str1 == "")
             {
-                str = "update wan_Admin set UserName='" + adminname.ToString() + "',RoleID='" + zl.ToString() + "' where UserID=" + userid.ToString();
+                str = "update wan_Admin set UserName='" + adminname + "',RoleID='" + zl + "' where UserID=" + userid.ToString();
                 Admin_SQL.SQL_Execute(str);
                 Literal1.Text = Admin_SQL.ErrStr("系统提示信息", "恭喜您！修改管理员成功！", "errr", false);
             }
             else
             {
-                str = "update wan_Admin set UserName='" + adminname.ToString() + "',Password='" + adminpass.ToString() + "',RoleID='" + zl.ToString() + "' where UserID=" + userid.ToString();
+                str = "update wan_Admin set UserName='" + adminname + "',Password='" + adminpass + "',RoleID='" + zl + "' where UserID=" + userid.ToString();
                 Admin_SQL.SQL_Execute(str);
-                Literal1.Text = Admin_SQL.ErrStr("系统提示信息", "恭喜您！修改管理员成功！<br/>请牢记您的密码：" + str1.ToString(), "errr", false);
+                Literal1.Text = Admin_SQL.ErrStr("系统提示信息", "恭喜您！修改管理员成功！<br/>请牢记您的密码：" + str1, "errr", false);
             }
         }
     }

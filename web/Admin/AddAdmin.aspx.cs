@@ -70,7 +70,7 @@ public partial class Admin_AddAdmin : System.Web.UI.Page//用户验证
         string zl = Admin_SQL.FiltChar(ZuLei.SelectedValue);
         string adminname = Admin_SQL.FiltChar(AdminName.Text.Trim());
         string adminpass = Admin_SQL.FiltChar(AdminPass.Text.Trim());
-        string str1 = adminpass;
+        string plainPassword = adminpass;
         adminpass = Users.Encrypt(adminpass);
 
         if (Button1.Text == "添加管理员")
@@ -85,14 +85,14 @@ public partial class Admin_AddAdmin : System.Web.UI.Page//用户验证
             {
                 str = "insert wan_Admin (UserName,Password,RoleID) values ('" + adminname + "','" + adminpass + "','" + zl + "')";
                 Admin_SQL.SQL_Execute(str);
-                Literal1.Text = Admin_SQL.ErrStr("系统提示信息", "恭喜您！添加管理员成功！<br/>请牢记您的密码：" + str1, "errr", false);
+                Literal1.Text = Admin_SQL.ErrStr("系统提示信息", "恭喜您！添加管理员成功！<br/>请牢记您的密码：" + plainPassword, "errr", false);
             }
         }
         else if (Button1.Text == "修改管理员")
         {
             int userid = 0;
             int.TryParse(Request.QueryString["UserID"], out userid);
-            if (str1 == "")
+            if (plainPassword == "")
             {
                 str = "update wan_Admin set UserName='" + adminname + "',RoleID='" + zl + "' where UserID=" + userid.ToString();
                 Admin_SQL.SQL_Execute(str);
@@ -102,7 +102,7 @@ public partial class Admin_AddAdmin : System.Web.UI.Page//用户验证
             {
                 str = "update wan_Admin set UserName='" + adminname + "',Password='" + adminpass + "',RoleID='" + zl + "' where UserID=" + userid.ToString();
                 Admin_SQL.SQL_Execute(str);
-                Literal1.Text = Admin_SQL.ErrStr("系统提示信息", "恭喜您！修改管理员成功！<br/>请牢记您的密码：" + str1, "errr", false);
+                Literal1.Text = Admin_SQL.ErrStr("系统提示信息", "恭喜您！修改管理员成功！<br/>请牢记您的密码：" + plainPassword, "errr", false);
             }
         }
     }

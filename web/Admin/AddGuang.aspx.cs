@@ -58,7 +58,7 @@ public class Admin_AddGuang : Page, IRequiresSessionState {
             Response.Write("<script>alert('上传图片的格式必须为.jpg格式');</script>");
             return;
         }
-        string fileName = UpPhoto1.PostedFile.FileName.ToString();
+        string fileName = UpPhoto1.PostedFile.FileName;
         string targetName = "01" + fileName.Substring(fileName.LastIndexOf("."));
         string thumbnailPath = Server.MapPath("../Picture/") + targetName;
         string uploadPath = Server.MapPath("../Picture/d") + targetName;
@@ -110,7 +110,7 @@ public class Admin_AddGuang : Page, IRequiresSessionState {
             Response.Write("<script>alert('上传图片的格式必须为.jpg格式');</script>");
             return;
         }
-        string fileName = UpPhoto2.PostedFile.FileName.ToString();
+        string fileName = UpPhoto2.PostedFile.FileName;
         string targetName = "02" + fileName.Substring(fileName.LastIndexOf("."));
         string thumbnailPath = Server.MapPath("../Picture/") + targetName;
         string uploadPath = Server.MapPath("../Picture/d") + targetName;
@@ -125,11 +125,11 @@ public class Admin_AddGuang : Page, IRequiresSessionState {
         AdminSite adminSite = new AdminSite();
         StringBuilder script = new StringBuilder();
         int adType = G_LeiX.SelectedIndex;
-        string adWidth = adminSite.FiltChar(G_kuan.Text.ToString());
-        string adHeight = adminSite.FiltChar(G_gao.Text.ToString());
-        string adLink = adminSite.FiltChar(G_link.Text.ToString());
-        string adTitle = adminSite.FiltChar(G_tishi.Text.ToString());
-        string adTarget = G_MuB.SelectedValue.ToString();
+        string adWidth = adminSite.FiltChar(G_kuan.Text);
+        string adHeight = adminSite.FiltChar(G_gao.Text);
+        string adLink = adminSite.FiltChar(G_link.Text);
+        string adTitle = adminSite.FiltChar(G_tishi.Text);
+        string adTarget = G_MuB.SelectedValue;
         if (adWidth == "" || adHeight == "") {
             adWidth = "80";
             adHeight = "250";
@@ -158,7 +158,7 @@ public class Admin_AddGuang : Page, IRequiresSessionState {
                 return;
             }
 
-            string fileName = UpPhoto3.PostedFile.FileName.ToString();
+            string fileName = UpPhoto3.PostedFile.FileName;
             Random random = new Random();
             DateTime now = DateTime.Now;
             string newName = now.Year.ToString();

@@ -160,8 +160,7 @@ public class Admin_AddGuang : Page, IRequiresSessionState {
 
             string fileName = UpPhoto3.PostedFile.FileName;
             Random random = new Random();
-            DateTime now = DateTime.Now;
-            string newName = now.Year.ToString();
+            string newName = DateTime.Now.Year.ToString();
             newName += DateTime.Now.Month.ToString().PadLeft(2, '0');
             newName += DateTime.Now.Day.ToString().PadLeft(2, '0');
             newName += DateTime.Now.Hour.ToString().PadLeft(2, '0');

@@ -34,7 +34,7 @@ public partial class Admin_AddGameX : System.Web.UI.Page
         wan_Game objGame = new wan_Game();
         try
         {
-            objGame.AddGame(txtGameName.Text, int.Parse(txtGameRank.Text.ToString()));
+            objGame.AddGame(txtGameName.Text, int.Parse(txtGameRank.Text));
             txtGameName.Text = "";
             txtGameRank.Text = "";
             Response.Write("<script>alert('代练游戏添加成功！');</script>");

@@ -63,13 +63,13 @@ public partial class Admin_AdminZu : System.Web.UI.Page
     protected void GoToPage_Click(object sender, EventArgs e)
     {
         int initialPageNumber = 0;
-        if (Admin_SQL.IsNumeric(FreePage.Text.ToString()) == false)
+        if (Admin_SQL.IsNumeric(FreePage.Text) == false)
         {
             initialPageNumber = 1;
         }
         else
         {
-            initialPageNumber = Int32.Parse(FreePage.Text.ToString());
+            initialPageNumber = Int32.Parse(FreePage.Text);
         }
         if (initialPageNumber < 1)
         {

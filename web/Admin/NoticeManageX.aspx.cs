@@ -165,7 +165,7 @@ public partial class Admin_NoticeManageX:System.Web.UI.Page {
         {
             for (i = 0; i < Notice.Length; i++)
             {
-                wan_Notice1.DeleteNotice(Convert.ToInt32(Notice[i].ToString()));
+                wan_Notice1.DeleteNotice(Convert.ToInt32(Notice[i]));
             }
             BindNotice();
             Response.Write("<script>alert('数据删除成功！');</script>");

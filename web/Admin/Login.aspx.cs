@@ -52,11 +52,11 @@ public partial class Admin_Login : System.Web.UI.Page
 
                 string count = dr["LoginTimes"].ToString();
 
-                int num = int.Parse(count) + 1;
+                int loginTimes = int.Parse(count) + 1;
                 //获取管理员IP地址
                 string ipaddress = Page.Request.UserHostAddress;
                 //记录登陆信息
-                objLogin.AddAdminInfo(int.Parse(UserID), ipaddress, num);
+                objLogin.AddAdminInfo(int.Parse(UserID), ipaddress, loginTimes);
                 dr.Close();
                 //管理员登陆页面
                 Response.Redirect("Admin_Default.aspx");

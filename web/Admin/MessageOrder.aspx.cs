@@ -128,8 +128,7 @@ public partial class Admin_MessageOrder : System.Web.UI.Page
         {
             for (i = 0; i < arr.Length; i++)
             {
-                string str2 = "DELETE wan_Message WHERE MessageID=" + int.Parse(arr[i]);
-                Admin_SQL.SQL_Execute(str2);
+                Admin_SQL.SQL_Execute("DELETE wan_Message WHERE MessageID=" + int.Parse(arr[i]));
             }
             Admin_SQL.GridView_BindPage(Session["str"].ToString(), grvMessage, false, FistPage, PrevPage, NextPage, LastPage, FreePage, GoToPage, SumPage, FenList);
             Response.Write("<script>alert('数据删除成功！');</script>");

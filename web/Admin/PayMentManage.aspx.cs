@@ -209,8 +209,7 @@ public partial class Admin_PayMentManage : System.Web.UI.Page
         try
         {
             UpPhoto.PostedFile.SaveAs(sFullPath);
-            string spPath = "\\Picture" + sPath;
-            return spPath;
+            return "\\Picture" + sPath;
         }
         catch (Exception ex)
         {

@@ -153,18 +153,18 @@ public partial class Admin_dlb : System.Web.UI.Page
         if (e.CommandName == "Delet")
         {
             //====删除代练吧
-            string str1 = e.CommandArgument.ToString();
-            str = "delete wan_Practice where UserID=" + str1;
+            string userID = e.CommandArgument.ToString();
+            str = "delete wan_Practice where UserID=" + userID;
             Admin_SQL.SQL_Execute(str);
-            str = "delete wan_Users where UserID=" + str1;
+            str = "delete wan_Users where UserID=" + userID;
             Admin_SQL.SQL_Execute(str);
             Admin_SQL.GridView_BindPage(Session["str"].ToString(), GridView1, false, FistPage, PrevPage, NextPage, LastPage, FreePage, GoToPage, SumPage, FenList);
             GridViewPiLiang();
         }
         if (e.CommandName == "KanZiLiao")
         {
-            string str1 = e.CommandArgument.ToString();
-            Response.Redirect("newshowN.aspx?UserID=" + str1);
+            string userID = e.CommandArgument.ToString();
+            Response.Redirect("newshowN.aspx?UserID=" + userID);
         }
     }
 

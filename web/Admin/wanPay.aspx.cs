@@ -213,7 +213,7 @@ public partial class Admin_wanPay:System.Web.UI.Page {
     // -------------------------------------------------
     protected void grvOrder_RowCommand(object sender, GridViewCommandEventArgs e)
     {
-        AdminSite objNewsClasses = new AdminSite();
+        AdminSite stateSql = new AdminSite();
         if (e.CommandName == "delete")
         {
             try
@@ -232,21 +232,19 @@ public partial class Admin_wanPay:System.Web.UI.Page {
         if (e.CommandName == "payBack")
         {
             string strTask = "SELECT State FROM wan_Pay WHERE PayID='"+int.Parse(e.CommandArgument.ToString())+"'";
-            SqlDataReader sdrPay = objNewsClasses.Data_Reader(strTask);
+            SqlDataReader sdrPay = stateSql.Data_Reader(strTask);
             if (sdrPay.Read())
             {
-                AdminSite objNewsClasses1 = new AdminSite();
+                AdminSite updateSql = new AdminSite();
                 if (sdrPay["State"].ToString() == "1")
                 {
-                    string str1 = "UPDATE wan_Pay SET State=0 WHERE PayID=" + int.Parse(e.CommandArgument.ToString());
-                    objNewsClasses1.SQL_Execute(str1);
+                    updateSql.SQL_Execute("UPDATE wan_Pay SET State=0 WHERE PayID=" + int.Parse(e.CommandArgument.ToString()));
                     Session["str"] = "SELECT wan_Pay.BusinessID,wan_Pay.State,wan_Pay.BankID,wan_Pay.PayID,wan_Pay.PayTime,wan_Pay.PayName,wan_Pay.Money,wan_Pay.State,wan_Bank.BankName,wan_Admin.UserName FROM wan_Pay,wan_Admin,wan_Bank,wan_Business WHERE wan_Pay.BankID=wan_Bank.BankID AND wan_Business.UserID=wan_Admin.UserID AND wan_Business.BusinessID=wan_Pay.BusinessID";
                     Admin_SQL.GridView_BindPage(Session["str"].ToString(), grvOrder, false, FistPage, PrevPage, NextPage, LastPage, FreePage, GoToPage, SumPage, FenList);
                 }
                 else if (sdrPay["State"].ToString() == "0")
                 {
-                    string str2 = "UPDATE wan_Pay SET State=1 WHERE PayID=" + int.Parse(e.CommandArgument.ToString());
-                    objNewsClasses1.SQL_Execute(str2);
+                    updateSql.SQL_Execute("UPDATE wan_Pay SET State=1 WHERE PayID=" + int.Parse(e.CommandArgument.ToString()));
                     Session["str"] = "SELECT wan_Pay.BusinessID,wan_Pay.State,wan_Pay.BankID,wan_Pay.PayID,wan_Pay.PayTime,wan_Pay.PayName,wan_Pay.Money,wan_Pay.State,wan_Bank.BankName,wan_Admin.UserName FROM wan_Pay,wan_Admin,wan_Bank,wan_Business WHERE wan_Pay.BankID=wan_Bank.BankID AND wan_Business.UserID=wan_Admin.UserID AND wan_Business.BusinessID=wan_Pay.BusinessID";
                     Admin_SQL.GridView_BindPage(Session["str"].ToString(), grvOrder, false, FistPage, PrevPage, NextPage, LastPage, FreePage, GoToPage, SumPage, FenList);
                 }

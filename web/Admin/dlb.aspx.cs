@@ -21,8 +21,8 @@ public partial class Admin_dlb : System.Web.UI.Page
         if (user.admin_NoTop(false))
         { return; }
 
-        AdminSite bid = new AdminSite();
-        if (!bid.AdminRole(3001))
+        AdminSite auth = new AdminSite();
+        if (!auth.AdminRole(3001))
         {
             Response.Redirect("Error.aspx");
             return;

@@ -23,15 +23,15 @@ public partial class Admin_dlbjm_FonN : System.Web.UI.Page
     }
     protected void Repeater1_ItemCommand(object source, RepeaterCommandEventArgs e)
     {
-        TextBox TianJiaFree = new TextBox();
-        LinkButton LinkButton1 = new LinkButton();
+        TextBox dianhua = new TextBox();
+        LinkButton Edit = new LinkButton();
         if (e.CommandName == "Edit")
         {
             for (int R_Sum = 0; R_Sum <= Repeater1.Items.Count - 1; R_Sum++)
             {
-                TianJiaFree = (TextBox)Repeater1.Items[R_Sum].FindControl("dianhua");
-                LinkButton1 = (LinkButton)Repeater1.Items[R_Sum].FindControl("Edit");
-                str = "update wan_Company set CompanyPhone='" + Admin_SQL.FiltChar(TianJiaFree.Text) + "' where CompanyID=" + LinkButton1.CommandArgument.ToString();
+                dianhua = (TextBox)Repeater1.Items[R_Sum].FindControl("dianhua");
+                Edit = (LinkButton)Repeater1.Items[R_Sum].FindControl("Edit");
+                str = "update wan_Company set CompanyPhone='" + Admin_SQL.FiltChar(dianhua.Text) + "' where CompanyID=" + Edit.CommandArgument.ToString();
                 Admin_SQL.SQL_Execute(str);
             }
             Literal1.Text = Admin_SQL.ErrStr("系统提示信息", "批量电话修改成功！", "Errr",false);

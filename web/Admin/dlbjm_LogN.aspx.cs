@@ -53,10 +53,10 @@ public partial class Admin_dlbjm_LogN : System.Web.UI.Page
     #region 数据操作
     protected void queding_Click(object sender, EventArgs e)
     {
-        string T = Admin_SQL.FiltChar(title.Text);
-        string ZW = zhengwen.Text.ToString().Replace("'", "''");
-        string N = Admin_SQL.GetName(Session["UserID"].ToString());      
-        str = "update wan_Agree set Intro='" + T + "',AgreeBody='" + ZW + "',Name='" + N + "',AgreeTime=getdate() where AgreeID=" + int.Parse(Request.QueryString["id"].ToString()).ToString();
+        string intro = Admin_SQL.FiltChar(title.Text);
+        string agreeBody = zhengwen.Text.ToString().Replace("'", "''");
+        string name = Admin_SQL.GetName(Session["UserID"].ToString());      
+        str = "update wan_Agree set Intro='" + intro + "',AgreeBody='" + agreeBody + "',Name='" + name + "',AgreeTime=getdate() where AgreeID=" + int.Parse(Request.QueryString["id"].ToString()).ToString();
         Admin_SQL.SQL_Execute(str);
         Literal1.Text = Admin_SQL.ErrStr("系统提示信息", "修改加盟注册条款成功！", "Errr", true);
     }

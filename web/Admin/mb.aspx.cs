@@ -19,8 +19,8 @@ public partial class Admin_mb : System.Web.UI.Page
         if (user.admin_NoTop(false))
         { return; }
 
-        AdminSite bid = new AdminSite();
-        if (!bid.AdminRole(5000))
+        AdminSite auth = new AdminSite();
+        if (!auth.AdminRole(5000))
         {
             Response.Redirect("Error.aspx");
             return;

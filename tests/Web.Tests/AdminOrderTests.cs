@@ -100,6 +100,8 @@ public class AdminOrderTests
         Assert.Equal(15, Regex.Matches(b.Html, "name=\"checkboxname\"").Count);
         b.Post("FreePage", "2", "GoToPage", "GO");
         Assert.Contains("页次：2/2 页", b.Text);
+        b.Post("FreePage", "", "GoToPage", "GO"); // an empty box: the first page
+        Assert.Contains("页次：1/2 页", b.Text);
     }
 
     [Fact]

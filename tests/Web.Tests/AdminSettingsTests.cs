@@ -15,6 +15,7 @@ public class AdminSettingsTests
     static readonly byte[] Jpeg = Convert.FromBase64String("/9j/4AAQSkZJRgABAQAAAQABAAD/2wBDAAgGBgcGBQgHBwcJCQgKDBQNDAsLDBkSEw8UHRofHh0aHBwgJC4nICIsIxwcKDcpLDAxNDQ0Hyc5PTgyPC4zNDL/2wBDAQkJCQwLDBgNDRgyIRwhMjIyMjIyMjIyMjIyMjIyMjIyMjIyMjIyMjIyMjIyMjIyMjIyMjIyMjIyMjIyMjIyMjL/wAARCAAUAGQDASIAAhEBAxEB/8QAHwAAAQUBAQEBAQEAAAAAAAAAAAECAwQFBgcICQoL/8QAtRAAAgEDAwIEAwUFBAQAAAF9AQIDAAQRBRIhMUEGE1FhByJxFDKBkaEII0KxwRVS0fAkM2JyggkKFhcYGRolJicoKSo0NTY3ODk6Q0RFRkdISUpTVFVWV1hZWmNkZWZnaGlqc3R1dnd4eXqDhIWGh4iJipKTlJWWl5iZmqKjpKWmp6ipqrKztLW2t7i5usLDxMXGx8jJytLT1NXW19jZ2uHi4+Tl5ufo6erx8vP09fb3+Pn6/8QAHwEAAwEBAQEBAQEBAQAAAAAAAAECAwQFBgcICQoL/8QAtREAAgECBAQDBAcFBAQAAQJ3AAECAxEEBSExBhJBUQdhcRMiMoEIFEKRobHBCSMzUvAVYnLRChYkNOEl8RcYGRomJygpKjU2Nzg5OkNERUZHSElKU1RVVldYWVpjZGVmZ2hpanN0dXZ3eHl6goOEhYaHiImKkpOUlZaXmJmaoqOkpaanqKmqsrO0tba3uLm6wsPExcbHyMnK0tPU1dbX2Nna4uPk5ebn6Onq8vP09fb3+Pn6/9oADAMBAAIRAxEAPwDi6KKK+ZP3EKKKKACiiigAooooAKKKKACiiigAooooAKKKKACiiigAooooAKKKKACiiigAooooAKKKKAP/2Q==");
     static readonly byte[] Gif = Convert.FromBase64String("R0lGODdhPAAoAIAAAPgAAAAAACwAAAAAPAAoAID4AAAAAAACMoSPqcvtD6OctNqLs968+w+G4kiW5omm6sq27gvH8kzX9o3n+s73/g8MCofEovGI1BUAADs=");
     static readonly byte[] Big = new byte[201 * 1024];
+    static readonly byte[] Tall = JpegOf(100, 50);
 
     static Browser Admin() => new Browser().LoginAdmin();
 
@@ -34,6 +35,17 @@ public class AdminSettingsTests
     static byte[] Fetch(string path)
     {
         using (var client = new WebClient()) return client.DownloadData(new Uri(Browser.Root, path));
+    }
+
+    // A blank JPEG of the given size.
+    static byte[] JpegOf(int width, int height)
+    {
+        using (var bitmap = new System.Drawing.Bitmap(width, height))
+        using (var stream = new MemoryStream())
+        {
+            bitmap.Save(stream, System.Drawing.Imaging.ImageFormat.Jpeg);
+            return stream.ToArray();
+        }
     }
 
     // Width and height of a JPEG, PNG or GIF.
@@ -174,6 +186,9 @@ public class AdminSettingsTests
     {
         var b = Admin();
         b.Get("Admin/AddGuang.aspx");
+        // A picture named .JPG lands in the file the home page shows, too.
+        Assert.Contains("上传图片成功", b.Upload("UpPhoto1", "x.JPG", "image/jpeg", Tall, "btnSave1", "上传"));
+        Assert.Equal(new[] { 591, 295 }, Size(Fetch("Picture/01.jpg")));
         Assert.Contains("上传图片成功", b.Upload("UpPhoto1", "a.jpg", "image/jpeg", Jpeg, "btnSave1", "上传"));
         Assert.Equal(new[] { 591, 118 }, Size(Fetch("Picture/01.jpg")));
         Assert.Contains("上传图片成功", b.Upload("UpPhoto2", "b.jpg", "image/jpeg", Jpeg, "btnSave2", "上传"));

@@ -58,8 +58,7 @@ public class Admin_AddGuang : Page, IRequiresSessionState {
             Response.Write("<script>alert('上传图片的格式必须为.jpg格式');</script>");
             return;
         }
-        string fileName = UpPhoto1.PostedFile.FileName;
-        string targetName = "01" + fileName.Substring(fileName.LastIndexOf("."));
+        string targetName = "01.jpg";
         string thumbnailPath = Server.MapPath("../Picture/") + targetName;
         string uploadPath = Server.MapPath("../Picture/d") + targetName;
         UpPhoto1.PostedFile.SaveAs(uploadPath);
@@ -110,8 +109,7 @@ public class Admin_AddGuang : Page, IRequiresSessionState {
             Response.Write("<script>alert('上传图片的格式必须为.jpg格式');</script>");
             return;
         }
-        string fileName = UpPhoto2.PostedFile.FileName;
-        string targetName = "02" + fileName.Substring(fileName.LastIndexOf("."));
+        string targetName = "02.jpg";
         string thumbnailPath = Server.MapPath("../Picture/") + targetName;
         string uploadPath = Server.MapPath("../Picture/d") + targetName;
         UpPhoto2.PostedFile.SaveAs(uploadPath);

@@ -377,8 +377,12 @@ public class AdminSite
     /// <returns></returns>
     public bool IsNumeric(string str)
     {
-        // An empty string returns true. Char.IsNumber also accepts non-ASCII digits and numeric
-        // symbols, so a true result does not guarantee that int.Parse will succeed.
+        // Char.IsNumber also accepts non-ASCII digits and numeric symbols, so a true result does
+        // not guarantee that int.Parse will succeed.
+        if (str.Length == 0)
+        {
+            return false;
+        }
         for (int i = 0; i < str.Length; i++)
         {
             if (!Char.IsNumber(str, i))

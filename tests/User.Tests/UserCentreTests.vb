@@ -370,7 +370,7 @@ Public Class UserCentreTests
         Dim s = NewStudio()
         Dim sent = Db.Unique("发出"), got = Db.Unique("收到")
         For i = 1 To 10
-            Db.Execute("insert wan_LeaveWord (LeaveTitle,ToWho,UserID,State) values ('早先的通知',0,@p0,1)", s.UserID)
+            Db.Execute("insert wan_LeaveWord (LeaveTitle,ToWho,UserID,State,LeaveTime) values ('早先的通知',0,@p0,1,@p1)", s.UserID, Now.AddDays(-1))
         Next
         Db.Execute("insert wan_LeaveWord (LeaveTitle,ToWho,UserID,IsReply) values (@p0,1,@p2,1),(@p1,0,@p2,0)", sent, got, s.UserID)
         s.B.Get("User/UserManage.aspx")
